@@ -19,7 +19,7 @@ Public Class Application
     ''' <summary>
     ''' Загружает конфигурацию приложения и настраивает обращения к веб-API
     ''' </summary>
-    Protected Friend Shared Function InitializeConfig() As Object
+    Protected Friend Shared Function aj() As Object
         If _pid Then
             ' It returns 1 on both the first and a repeated call.
             Return 1

@@ -79,8 +79,7 @@ End Class
         If Not LibSecurity.[IS] Then
             Exit Sub
         End If
-        DataWorker(Of Data.Config.AppConfig).loadFromExecutableFolder(True)
-        ' AppConfig must not be Nothing here.
+        AppConfig = DataWorker(Of Data.Config.AppConfig).loadFromExecutableFolder(True)
         AppConfig.IsModify = False
     End Sub
 

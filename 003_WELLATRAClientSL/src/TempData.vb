@@ -14,8 +14,8 @@ Imports System.Security.Principal
 ''' </example>
 Public Class TempData
     ''' <summary>
-    ''' Shared, so every instance is rooted in the current user's temp folder. The value is read
-    ''' once, when the type is first used.
+    ''' Shared, so every TempData instance is rooted in the current user's temp folder. The value is
+    ''' read once, when the type is first used.
     ''' </summary>
     Private Shared directory As String = My.Computer.FileSystem.SpecialDirectories.Temp 'создаем временный каталог
     Private applicationFolder As String
@@ -41,7 +41,17 @@ Public Class TempData
         Get
             ' If companyFolder is an absolute path, Path.Combine returns it as is and the temp
             ' root is dropped.
-            Return IO.Path.Combine(directory, companyFolder)
+            Return IO.Path.Combine(RootFolder, companyFolder)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The folder that holds the company folder; the temp folder here, another root in the classes
+    ''' that inherit this one.
+    ''' </summary>
+    Protected Overridable ReadOnly Property RootFolder As String
+        Get
+            Return directory
         End Get
     End Property
 
@@ -70,6 +80,7 @@ Public Class TempData
         'проверка наличия базовой папки
         If Not IO.Directory.Exists(CompanyFolderPath) Then
             Dim dinfo = IO.Directory.CreateDirectory(CompanyFolderPath)
+            Try
             Dim dSecurity As DirectorySecurity = dinfo.GetAccessControl()
             ' No inheritance flags, so this rule covers the company folder itself and not its
             ' children.
@@ -77,11 +88,15 @@ Public Class TempData
             Dim Mod1 As Boolean
             dSecurity.ModifyAccessRule(AccessControlModification.Add, fsa, Mod1)
             dinfo.SetAccessControl(dSecurity)
+            Catch ex As PlatformNotSupportedException
+                ' No ACLs on this platform (Mono): the folder stays with its default rights.
+            End Try
         End If
         'проверка наличия папки приложения
         If Not IO.Directory.Exists(ApplicationFolderPath) Then
             Dim dinfoapp = IO.Directory.CreateDirectory(ApplicationFolderPath)
             If allUsers Then
+                Try
                 Dim dSecurity As DirectorySecurity = dinfoapp.GetAccessControl()
 
                 ' InheritOnly with container and object inheritance makes the rule apply to
@@ -92,6 +107,9 @@ Public Class TempData
                 Dim Mod1 As Boolean
                 dSecurity.ModifyAccessRule(AccessControlModification.Add, fsa, Mod1)
                 dinfoapp.SetAccessControl(dSecurity)
+                Catch ex As PlatformNotSupportedException
+                    ' No ACLs on this platform (Mono): the folder stays with its default rights.
+                End Try
             End If
         End If
     End Sub

@@ -8,13 +8,13 @@ Namespace API
 
         Protected Friend Shared ReadOnly Property myID As String
             Get
-                Return New SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), DateAndTime.Now.ToString("ddhMMh") & "<secret-key>")
+                Return New SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>")
 
             End Get
         End Property
         Public Shared ReadOnly Property ID As String
             Get
-                Return New SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), "<id-key>" & DateAndTime.Now.ToString("ddMMhh"))
+                Return New SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), "<LIBRARY_ID_KEY>" & DateAndTime.Now.ToString("ddMMhh"))
 
             End Get
         End Property
@@ -54,7 +54,7 @@ Namespace API
             Try
                 If Not HashFromFile(System.Reflection.Assembly.GetCallingAssembly.Location) =
                     New CryptoLibrary.SimplyCryptAES().Decrypt(_s,
-                        DateAndTime.Now.ToString("ddhMMh") & "<secret-key>") Then
+                        DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>") Then
                     _is = False
                 Else
                     _is = True
@@ -71,7 +71,7 @@ Namespace API
                 Try
                     If Not HashFromFile(System.Reflection.Assembly.GetCallingAssembly.Location) =
                          New CryptoLibrary.SimplyCryptAES().Decrypt(_l,
-                             DateAndTime.Now.ToString("ddhMMh") & "<secret-key>") Then
+                             DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>") Then
                         empty.Add("*")
                     Else
                         _is = True
@@ -84,7 +84,7 @@ Namespace API
                 End Try
                 For Each addins In System.Reflection.Assembly.GetCallingAssembly.GetReferencedAssemblies.Where(Function(elem) _filter.ContainsKey(elem.Name)).Select(Function(elem) elem)
                     Dim _asm = System.Reflection.Assembly.Load(addins.ToString)
-                    If Not HashFromFile(_asm.Location) = New CryptoLibrary.SimplyCryptAES().Decrypt(_filter(addins.Name).Invoke, "<id-key>" & DateAndTime.Now.ToString("ddMMhh")) Then
+                    If Not HashFromFile(_asm.Location) = New CryptoLibrary.SimplyCryptAES().Decrypt(_filter(addins.Name).Invoke, "<LIBRARY_ID_KEY>" & DateAndTime.Now.ToString("ddMMhh")) Then
                         empty.Add(HashFromFile(_asm.Location))
                     End If
                 Next

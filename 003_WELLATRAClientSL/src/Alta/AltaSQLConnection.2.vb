@@ -322,7 +322,7 @@ Namespace Alta
                 Dim idOLd As String = _pass.id
 
                 _pass.WELLATRA_Partion.AsParallel.ForAll(Sub(Partion As AltaPass.Partion)
-                                                        Partion.pass = idOLd
+                                                        Partion.main_id = idOLd
                                                     End Sub)
 
                 Dim cmdPost As New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
@@ -378,7 +378,7 @@ Namespace Alta
             _pass.id = regmain
 
             _pass.WELLATRA_Partion.AsParallel.ForAll(Sub(Partion As AltaPassRegistration.Partion)
-                                                    Partion.reg_main = regmain
+                                                    Partion.main_id = regmain
                                                     Partion.id_int = partionId
                                                     partionId += 1
                                                 End Sub)
@@ -387,6 +387,7 @@ Namespace Alta
                                           Partion.WELLATRA_Goods.AsParallel.ForAll(
                                                   Sub(Good As AltaPassRegistration.Good)
                                                       Good.id_int = goodid
+                                                      Good.main_id = regmain
                                                       goodid += 1
                                                   End Sub)
                                       End Sub)

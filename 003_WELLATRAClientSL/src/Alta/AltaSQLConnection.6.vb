@@ -1,6 +1,5 @@
 Imports WELLATRA.Client.SL.wellaTraWebService
 Imports WELLATRA.Client.SL.Data.Config
-Imports WELLATRA.Core
 Imports WELLATRA.Client.SL.API
 Imports System.Data.SqlClient
 Imports System.Xml
@@ -208,15 +207,15 @@ Partial Public Class AltaSQLConnection
             ' as UTF-8, drops characters before the first "<", then removes every character that
             ' is neither ASCII nor Cyrillic. A UTF-8 BOM (EF BB BF) before "<" is removed by the
             ' byte trim.
-            cleanString = Regex.Replace(TrimData(Encoding.UTF8.GetString(TrimBiteData(If(zipMode > 0, WELLATRA.Core.Zlib.DecompressZlib(New IO.MemoryStream(file)), file)))), "[^\u0000-\u007F\p{IsCyrillic}]", String.Empty, RegexOptions.Multiline)
+            cleanString = Regex.Replace(TrimData(Encoding.UTF8.GetString(TrimBiteData(If(zipMode > 0, Zlib.DecompressZlib(New IO.MemoryStream(file)), file)))), "[^\u0000-\u007F\p{IsCyrillic}]", String.Empty, RegexOptions.Multiline)
             nXMLDoc.LoadXml(cleanString)
 
         Catch ex As Exception
             ' The first failure is retried with LoadXmlExt on the same cleaned text.
             Try
-                nXMLDoc.LoadXmlExt(Regex.Replace(TrimData(Encoding.UTF8.GetString(TrimBiteData(If(zipMode > 0, WELLATRA.Core.Zlib.DecompressZlib(New IO.MemoryStream(file)), file)))), "[^\u0000-\u007F\p{IsCyrillic}]", String.Empty, RegexOptions.Multiline))
+                nXMLDoc.LoadXmlExt(Regex.Replace(TrimData(Encoding.UTF8.GetString(TrimBiteData(If(zipMode > 0, Zlib.DecompressZlib(New IO.MemoryStream(file)), file)))), "[^\u0000-\u007F\p{IsCyrillic}]", String.Empty, RegexOptions.Multiline))
             Catch ex2 As Exception
-                Dim resStr = Regex.Replace(TrimData(Encoding.UTF8.GetString(TrimBiteData(If(zipMode > 0, WELLATRA.Core.Zlib.DecompressZlib(New IO.MemoryStream(file)), file)))), "[^\u0000-\u007F\p{IsCyrillic}]", String.Empty, RegexOptions.Multiline)
+                Dim resStr = Regex.Replace(TrimData(Encoding.UTF8.GetString(TrimBiteData(If(zipMode > 0, Zlib.DecompressZlib(New IO.MemoryStream(file)), file)))), "[^\u0000-\u007F\p{IsCyrillic}]", String.Empty, RegexOptions.Multiline)
                 ' Logs the first exception with the cleaned text, then rethrows the second one.
                 API.appsWebApi.TraceErrorDirectly(ex, resStr)
                 Throw ex2

@@ -62,7 +62,7 @@ Namespace Data.Config
         ''' <summary>
         ''' Информация по лицензии поставщика
         ''' </summary>
-        Private _mLicense As New Config.LicDataItem
+        Private _mLicense As New LicDataItem
 
         ''' <summary>
         ''' Идентификатор поставщика
@@ -252,11 +252,11 @@ Namespace Data.Config
         ''' <summary>
         ''' Информация по лицензии поставщика
         ''' </summary>
-        Public Property License As Config.LicDataItem
+        Public Property License As LicDataItem
             Get
                 Return _mLicense
             End Get
-            Set(value As Config.LicDataItem)
+            Set(value As LicDataItem)
                 ' This compares references. Changing members of the current License object is not
                 ' reported here and does not set IsModify.
                 If Not _mLicense Is value Then
@@ -274,7 +274,7 @@ Namespace Data.Config
                 Return _mOrgSKEY
             End Get
             Set(value As String)
-                ' The API reads this value through the delegate set in InitializeConfig.
+                ' The API reads this value through the delegate set in Application.aj.
                 If value <> _mOrgSKEY Then
                     _mOrgSKEY = value
                     NotifyPropertyChanged("MOrkSKEY")
@@ -382,27 +382,27 @@ Namespace Data.Config
             ' This fires only when membership changes (add, remove, replace, move, reset). Edits
             ' to an item's own properties do not reach this handler.
             NotifyPropertyChanged("DataBases")
-            NotifyPropertyChanged("DataBaseAll")
+            NotifyPropertyChanged("DatabaseAll")
         End Sub
 
         Private Sub _mOneSDataBases_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _mOneSDataBases.CollectionChanged
             NotifyPropertyChanged("OneSDataBases")
-            NotifyPropertyChanged("DataBaseAll")
+            NotifyPropertyChanged("DatabaseAll")
         End Sub
 
         Private Sub _mAltaSVHSDataBases_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _mAltaSVHSDataBases.CollectionChanged
             NotifyPropertyChanged("AltaSVHSDataBases")
-            NotifyPropertyChanged("DataBaseAll")
+            NotifyPropertyChanged("DatabaseAll")
         End Sub
 
         Private Sub _mAltaEDDataBases_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _mAltaEDDataBases.CollectionChanged
             NotifyPropertyChanged("AltaEDDataBases")
-            NotifyPropertyChanged("DataBaseAll")
+            NotifyPropertyChanged("DatabaseAll")
         End Sub
 
         Private Sub _mAltaImportDataBases_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _mAltaImportDataBases.CollectionChanged
             NotifyPropertyChanged("AltaImportDataBases")
-            NotifyPropertyChanged("DataBaseAll")
+            NotifyPropertyChanged("DatabaseAll")
         End Sub
 
     End Class

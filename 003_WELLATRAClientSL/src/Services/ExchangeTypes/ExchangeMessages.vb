@@ -250,6 +250,7 @@ Namespace Services.ExchangeTypes
                     Public Property price_f As Decimal
                     Public Property packs_f As Int32
                     Public Property weight_f As Decimal
+                    Public Property id_int As Integer
 
 
                 End Class
@@ -270,6 +271,7 @@ Namespace Services.ExchangeTypes
                     Public Property invcurr As String
                     Public Property invpacks As Int32
                     Public Property invweight As Decimal
+                    Public Property id_int As Integer
 
                 End Class
             End Class
