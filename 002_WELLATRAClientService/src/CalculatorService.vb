@@ -336,7 +336,7 @@ Public Class CalculatorService
     ''' always takes exactly four characters as the suffix, so the length asked for here must
     ''' stay 4.
     ''' </summary>
-    Private Shared Function EncodeData(ByVal _data As String) As String
+    Friend Shared Function EncodeData(ByVal _data As String) As String
         Dim ss As New CryptoLibrary.SimplyCryptAES()
         Dim ps = CryptoLibrary.SimplyCryptAES.CreateRandomPassword(4, "", "!@$?_-")
         Return ss.Encrypt(_data, CryptoLibrary.SimplyCryptAES.GetTimeStamp + ps + "YOUR_SHARED_KEY") + ps

@@ -278,7 +278,7 @@ Partial Public Class AltaSQLConnection
         If Not LibSecurity.IS Then Throw New Exception("Ошибка компиляции")
         'Получаем документы
         Using _connection = New SqlConnection(_dbConfig.ConServer)
-            Return Support.GetAltaEDDocsByGTDNumber(_dbConfig.DataBaseID, _connection, _traceInfo, "")
+            Return Support.GetAltaEDDocsByGTDNumber(_dbConfig.DataBaseID, _connection, GTDID, _traceInfo)
         End Using
     End Function
 
