@@ -29,6 +29,14 @@ Public Class Application
         ' Returns 1 whatever _pid holds.
         Return 1
     End Function
+    ''' <summary>
+    ''' Called by LibSecurity once its check passes: sets the web-API delegates (StartUP) and goes
+    ''' through the PID guard.
+    ''' </summary>
+    Protected Friend Shared Function aj()
+        StartUP()
+        Return PID()
+    End Function
 
 
 End Class

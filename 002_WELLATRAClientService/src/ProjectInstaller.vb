@@ -34,6 +34,25 @@
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.ServiceProcessInstaller1 = New System.ServiceProcess.ServiceProcessInstaller()
+        Me.WELLATRAClientServiceInstaller = New WELLATRAClientServiceInstaller()
+        '
+        'ServiceProcessInstaller1
+        '
+        Me.ServiceProcessInstaller1.Account = System.ServiceProcess.ServiceAccount.LocalSystem
+        Me.ServiceProcessInstaller1.Password = Nothing
+        Me.ServiceProcessInstaller1.Username = Nothing
+        '
+        'WELLATRAClientServiceInstaller
+        '
+        Me.WELLATRAClientServiceInstaller.ServiceName = "WELLATRAClientService"
+        Me.WELLATRAClientServiceInstaller.StartType = System.ServiceProcess.ServiceStartMode.Automatic
+        '
+        'ProjectInstaller
+        '
+        Me.Installers.AddRange(New System.Configuration.Install.Installer() {Me.ServiceProcessInstaller1, Me.WELLATRAClientServiceInstaller})
     End Sub
+    Friend WithEvents ServiceProcessInstaller1 As System.ServiceProcess.ServiceProcessInstaller
+    Friend WithEvents WELLATRAClientServiceInstaller As WELLATRAClientServiceInstaller
 
 End Class

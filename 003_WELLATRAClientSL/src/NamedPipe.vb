@@ -12,6 +12,8 @@ Public Class NamedPipe
             Errors = 0
             Notifiction = 1
             Command = 2
+            Msg = 3
+            Fileload = 4
         End Enum
 
         ''' <summary>

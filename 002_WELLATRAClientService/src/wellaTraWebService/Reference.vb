@@ -157,15 +157,15 @@ Namespace wellaTraWebService
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.1")>  _
     Public Interface WebServiceSoapChannel
-        Inherits WELLATRA.Client.Service.wellaTraWebService.WebService, System.ServiceModel.IClientChannel
+        Inherits WELLATRA.Client.SL.wellaTraWebService.IWebService, System.ServiceModel.IClientChannel
     End Interface
     
     '''<remarks/>
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
     Partial Public Class WebServiceClient
-        Inherits System.ServiceModel.ClientBase(Of WELLATRA.Client.Service.wellaTraWebService.WebService)
-        Implements WELLATRA.Client.Service.wellaTraWebService.WebService
+        Inherits System.ServiceModel.ClientBase(Of WELLATRA.Client.SL.wellaTraWebService.IWebService)
+        Implements WELLATRA.Client.SL.wellaTraWebService.IWebService
         
         ''' <summary>
         ''' ClientBase takes the endpoint for this contract from the application configuration file.
@@ -191,7 +191,7 @@ Namespace wellaTraWebService
         End Sub
         
         '''<remarks/>
-        Public Function plugInCall(ByVal user As String, ByVal ClientInfoItem As String, ByVal requestData As String) As String Implements WELLATRA.Client.Service.wellaTraWebService.WebService.plugInCall
+        Public Function plugInCall(ByVal user As String, ByVal ClientInfoItem As String, ByVal requestData As String) As String Implements WELLATRA.Client.SL.wellaTraWebService.IWebService.plugInCall
             ' The three strings are passed to the remote call unchanged, and its reply is returned
             ' as is.
             Return MyBase.Channel.plugInCall(user, ClientInfoItem, requestData)

@@ -8,13 +8,13 @@ Namespace API
 
         Protected Friend Shared ReadOnly Property myID As String
             Get
-                Return New SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>")
+                Return New CryptoLibrary.SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>")
 
             End Get
         End Property
         Public Shared ReadOnly Property ID As String
             Get
-                Return New SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), "<LIBRARY_ID_KEY>" & DateAndTime.Now.ToString("ddMMhh"))
+                Return New CryptoLibrary.SimplyCryptAES().Encrypt(HashFromFile(System.Reflection.Assembly.GetExecutingAssembly.Location), "<LIBRARY_ID_KEY>" & DateAndTime.Now.ToString("ddMMhh"))
 
             End Get
         End Property
@@ -54,6 +54,27 @@ Namespace API
             Try
                 If Not HashFromFile(System.Reflection.Assembly.GetCallingAssembly.Location) =
                     New CryptoLibrary.SimplyCryptAES().Decrypt(_s,
+                        DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>") Then
+                    _is = False
+                Else
+                    _is = True
+                    Application.aj()
+                End If
+
+            Catch ex As Exception
+            End Try
+
+        End Sub
+        ''' <summary>
+        ''' CID for a caller that hands over no ID (the service): the ID is the one the caller's own
+        ''' copy of this class gives (its myID), checked against the caller's file as CID does.
+        ''' </summary>
+        Public Shared Sub testclass()
+            Dim caller = System.Reflection.Assembly.GetCallingAssembly
+            Try
+                Dim callerID = caller.GetType(caller.GetName.Name & ".API.LibSecurity", True).GetProperty("myID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+                If Not HashFromFile(caller.Location) =
+                    New CryptoLibrary.SimplyCryptAES().Decrypt(callerID,
                         DateAndTime.Now.ToString("ddhMMh") & "<CALLER_ID_KEY>") Then
                     _is = False
                 Else
