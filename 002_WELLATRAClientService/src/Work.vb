@@ -41,63 +41,63 @@ Public Class Work
     End Sub
 
     ''' <summary>
-    ''' Executes the requests the server queued for each configured Alta and SVH database and
-    ''' reports each one with its status. Objects for import are left to DoWorkImportFromWELLATRA.
+    ''' Executes the requests the server queued for this client against the database whose call
+    ''' received them, and reports each one with its status. Objects for import stay for
+    ''' DoWorkImportFromWELLATRA.
     ''' </summary>
     Public Shared Sub DoWorkServerRequest(ByRef _SEND As Boolean)
         Using client = apiiBOWebService.getConnection(Nothing)
-            For Each db As AltaCommoneDatabaseConfig In AltaDatabases()
+            For Each received In TakeRequests(client, False)
                 Dim trace As String = ""
-                Dim ci = GetClientInfo(db)
-                For Each request In client.GetServerRequests("", EncodeData(ci), "")
-                    If ImportMessageType(request) <> "" Then Continue For
-                    Dim result As New ServerRequestsItem With {.id = request.id, .type = request.type, .status = Sys_wellaTra_ServerRequestRequestStatusTypes.Complite, .data = ""}
-                    Try
-                        Select Case request.type
-                            Case Sys_wellaTra_ServerRequestRequestTypes.DBConnection
-                                result.data = AltaSQL.MakeReguest(db, request.data, trace)
-                            Case Sys_wellaTra_ServerRequestRequestTypes.Declaration
-                                Dim sent = SendDeclaration(client, ci, db, request.data, trace)
-                                result.data = sent.ToString
-                                If sent = 0 Then result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.CompliteNotFound
-                            Case Sys_wellaTra_ServerRequestRequestTypes.System
-                                If RequestElement(request.data, "func").ToLower = "svhdatarequest" Then
-                                    ' SVHFindDispetcherData reads these on the next export.
-                                    db.TempList_requests.Add(request)
-                                    _SEND = True
-                                Else
-                                    Throw New Exception("Неизвестная функция запроса")
-                                End If
-                        End Select
-                    Catch ex As Exception
-                        result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.Err
-                        result.data = ex.Message
-                        appsWebApi.TraceErrorDirectly(ex, trace)
-                    End Try
-                    client.SetServerRequestsResult("", EncodeData(ci), EncodeData(JsonConvert.SerializeObject(result)))
-                Next
+                Dim request = received.Item3
+                Dim db = AltaDatabases().FirstOrDefault(Function(d) d.Id = received.Item1)
+                Dim result As New ServerRequestsItem With {.id = request.id, .type = request.type, .status = Sys_wellaTra_ServerRequestRequestStatusTypes.Complite, .data = ""}
+                Try
+                    Select Case request.type
+                        Case Sys_wellaTra_ServerRequestRequestTypes.DBConnection
+                            result.data = AltaSQL.MakeReguest(db, request.data, trace)
+                        Case Sys_wellaTra_ServerRequestRequestTypes.Declaration
+                            Dim sent = SendDeclaration(client, received.Item2, db, request.data, trace)
+                            result.data = sent.ToString
+                            If sent = 0 Then result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.CompliteNotFound
+                        Case Sys_wellaTra_ServerRequestRequestTypes.System
+                            If RequestElement(request.data, "func").ToLower = "svhdatarequest" Then
+                                ' SVHFindDispetcherData reads these on the next export.
+                                For Each svh In SharedObject.AppConfig.AltaSVHSDataBases
+                                    svh.TempList_requests.Add(request)
+                                Next
+                                _SEND = True
+                            Else
+                                Throw New Exception("Неизвестная функция запроса")
+                            End If
+                    End Select
+                Catch ex As Exception
+                    result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.Err
+                    result.data = ex.Message
+                    appsWebApi.TraceErrorDirectly(ex, trace)
+                End Try
+                client.SetServerRequestsResult("", EncodeData(received.Item2), EncodeData(JsonConvert.SerializeObject(result)))
             Next
         End Using
     End Sub
 
     ''' <summary>
-    ''' Writes the objects the server sends for the warehouse (a request whose data is a list
-    ''' message of contacts, passes, pass registrations or exit passes) into each SVH database and
-    ''' confirms each request with the written objects or the error.
+    ''' Writes the objects the server sends for the warehouse (a System request whose data is a
+    ''' list message of contacts, passes, pass registrations or exit passes) into each SVH
+    ''' database and confirms each request with the written objects, now holding their ids in the
+    ''' SVH database, or with the error.
     ''' </summary>
     Public Shared Sub DoWorkImportFromWELLATRA(ByRef _SEND As Boolean)
         Using client = apiiBOWebService.getConnection(Nothing)
-            For Each db As AltaSVHDatabaseConfig In SharedObject.AppConfig.AltaSVHSDataBases
+            For Each received In TakeRequests(client, True)
                 Dim trace As String = ""
-                Dim ci = GetClientInfo(db)
-                For Each request In client.GetServerRequests("", EncodeData(ci), "")
-                    Dim msgType = ImportMessageType(request)
-                    If msgType = "" Then Continue For
-                    Dim result As New ServerRequestsItem With {.id = request.id, .type = request.type, .status = Sys_wellaTra_ServerRequestRequestStatusTypes.Complite}
-                    Try
-                        Dim answers As New List(Of String)
-                        Dim objects As IList
-                        Select Case msgType
+                Dim request = received.Item3
+                Dim result As New ServerRequestsItem With {.id = request.id, .type = request.type, .status = Sys_wellaTra_ServerRequestRequestStatusTypes.Complite}
+                Try
+                    Dim answers As New List(Of String)
+                    Dim objects As IList = Nothing
+                    For Each db In SharedObject.AppConfig.AltaSVHSDataBases
+                        Select Case ImportMessageType(request)
                             Case NameOf(Msgs.AltaSVH.AltaContact)
                                 Dim list = request.data.DeSerilize(Of Msgs.MessageBaseListData(Of Msgs.AltaSVH.AltaContact))().Data
                                 For Each o In list
@@ -123,24 +123,49 @@ Public Class Work
                                 Next
                                 objects = list
                         End Select
-                        ' "NF:" marks an object that was already there.
-                        If answers.Any(Function(a) a = "") Then _SEND = True
-                        If answers.Any(Function(a) a.StartsWith("NF:")) Then
-                            result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.CompliteNotFound
-                            result.data = String.Join(vbCrLf, answers)
-                        Else
-                            result.data = JsonConvert.SerializeObject(objects)
-                        End If
-                    Catch ex As Exception
-                        result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.Err
-                        result.data = ex.Message
-                        appsWebApi.TraceErrorDirectly(ex, trace)
-                    End Try
-                    client.SetServerRequestsResult("", EncodeData(ci), EncodeData(JsonConvert.SerializeObject(result)))
-                Next
+                    Next
+                    ' "" is a written object; "NF:" one that was already there.
+                    If answers.Contains("") Then _SEND = True
+                    If answers.Any(Function(a) a.StartsWith("NF:")) Then
+                        result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.CompliteNotFound
+                        result.data = String.Join(vbCrLf, answers)
+                    Else
+                        result.data = JsonConvert.SerializeObject(objects)
+                    End If
+                Catch ex As Exception
+                    result.status = Sys_wellaTra_ServerRequestRequestStatusTypes.Err
+                    result.data = ex.Message
+                    appsWebApi.TraceErrorDirectly(ex, trace)
+                End Try
+                client.SetServerRequestsResult("", EncodeData(received.Item2), EncodeData(JsonConvert.SerializeObject(result)))
             Next
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Requests the server handed out and not yet executed: the id of the database whose call
+    ''' received it, that call's client info, the request. The server hands each out once, and
+    ''' both DoWorkServerRequest and DoWorkImportFromWELLATRA take theirs from here.
+    ''' </summary>
+    Private Shared ReadOnly _received As New List(Of Tuple(Of Guid, String, ServerRequestsItem))
+
+    ''' <summary>
+    ''' Asks the server for the requests of each Alta and SVH database, then takes out of the
+    ''' received ones those that carry objects for import (import True) or the others.
+    ''' </summary>
+    Private Shared Function TakeRequests(client As wellaTraWebService.WebServiceClient, import As Boolean) As List(Of Tuple(Of Guid, String, ServerRequestsItem))
+        SyncLock _received
+            For Each db In AltaDatabases()
+                Dim ci = GetClientInfo(db)
+                For Each request In client.GetServerRequests("", EncodeData(ci), "")
+                    _received.Add(Tuple.Create(db.Id, ci, request))
+                Next
+            Next
+            Dim taken = _received.Where(Function(r) (ImportMessageType(r.Item3) <> "") = import).ToList
+            _received.RemoveAll(Function(r) taken.Contains(r))
+            Return taken
+        End SyncLock
+    End Function
 
     ''' <summary>
     ''' The export: new ED messages of each Alta database, then the process data, declarations and
