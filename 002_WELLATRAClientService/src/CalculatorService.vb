@@ -66,6 +66,45 @@ Public Class CalculatorService
 
     Public Overloads Function GetDT(ByVal [data] As String) As String Implements ICalculator.GetDT
         Try
+            SharedObject.Load()
+            ' Input is "#%"-separated: key, then the period's start and end in fields 2 and 3.
+            Dim cs = System.Text.RegularExpressions.Regex.Split([data], "#%")
+            If cs.Count > 0 Then
+                Dim OneSDatabaseConfig As OneSDatabaseConfig = SharedObject.AppConfig.OneSDataBases _
+                    .Where(Function(_e) _e.SecretKey = cs(0)) _
+                    .Select(Function(_e) _e) _
+                    .FirstOrDefault()
+                If OneSDatabaseConfig Is Nothing Then
+                    Dim result As New XElement("data")
+                    Dim error_ = New XElement("error")
+                    error_.Add(New XElement("code", "01"))
+                    error_.Add(New XElement("msg", "Ошибка авторизации 1C  в WELLATRA клиенте"))
+                    result.Add(error_)
+                    Return result.ToString
+                End If
+
+                Using client = apiiBOWebService.getConnection(Nothing)
+                    Dim ClientInfoItem = New ClientInfoItem With {.Id = SharedObject.AppConfig.License.PCGuid}
+                    ClientInfoItem.DatabaseID = CStr([GetParam](cs, 3, OneSDatabaseConfig.Id.ToString()))
+                    ClientInfoItem.Application = System.Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
+
+                    Dim rec As New Services.ExchangeTypes.ExchangeMessages.OneS.DTListRequest
+                    rec.msgType = "DTRequest"
+                    rec.Start = Date.Parse(CStr([GetParam](cs, 2, Now)))
+                    rec.End = Date.Parse(CStr([GetParam](cs, 3, Now)))
+
+                    Dim request As New PluginRequestsItem
+                    request.data = Newtonsoft.Json.JsonConvert.SerializeObject(rec)
+                    request.pluginID = "1002"
+                    Return client.plugInCall("", EncodeData(Newtonsoft.Json.JsonConvert.SerializeObject(ClientInfoItem)), EncodeData(Newtonsoft.Json.JsonConvert.SerializeObject(request)))
+                End Using
+            End If
+            Dim d As New XElement("data")
+            Dim error2 = New XElement("error")
+            error2.Add(New XElement("code", "98"))
+            error2.Add(New XElement("msg", "Ошибка обработки параметров для получения данных"))
+            d.Add(error2)
+            Return d.ToString
         Catch ex As Exception
             appsWebApi.TraceErrorDirectly(ex, "")
             Dim result As New XElement("data")
