@@ -1,0 +1,111 @@
+Imports WELLATRA.Client.SL
+Imports WELLATRA.Client.SL.CryptoLibrary
+Imports WELLATRA.Client.SL.FenverelServiceST
+Imports WELLATRA.Client.SL.wellaTraWebService
+
+''' <summary>
+''' Starts the web services stand-in with the README's start script (which also points the code's
+''' host names at 127.0.0.1) on a folder of its own, and stops it after.
+''' </summary>
+Public Class StandIn
+    Implements IDisposable
+
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "webservices-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _process As Process
+
+    Public Sub New()
+        Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While Not File.Exists(Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh"))
+            dir = dir.Parent
+        End While
+        ' Another test run may hold port 80 for a while.
+        Dim until = Date.Now.AddMinutes(2)
+        While PortTaken() AndAlso Date.Now < until
+            Threading.Thread.Sleep(500)
+        End While
+        _process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh") & """ """ & Folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        _process.StandardOutput.ReadLine()
+    End Sub
+
+    Private Shared Function PortTaken() As Boolean
+        Try
+            Using c As New Net.Sockets.TcpClient("127.0.0.1", 80)
+                Return True
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _process.Kill()
+        _process.WaitForExit()
+        Directory.Delete(Folder, True)
+    End Sub
+End Class
+
+Public Class WebServicesTests
+    Implements IClassFixture(Of StandIn)
+
+    Private ReadOnly _folder As String
+
+    Public Sub New(standIn As StandIn)
+        _folder = standIn.Folder
+    End Sub
+
+    ''' <summary>Wraps text the way 002 CalculatorService.EncodeData does.</summary>
+    Private Shared Function Encode(text As String) As String
+        Dim ps = SimplyCryptAES.CreateRandomPassword(4, "", "!@$?_-")
+        Return New SimplyCryptAES().Encrypt(text, SimplyCryptAES.GetTimeStamp + ps + "YOUR_SHARED_KEY") + ps
+    End Function
+
+    <Fact>
+    Public Sub TimeTokenAndErrorTracesReachTheAppsService()
+        API.appsWebApi.MOrkSKEY = Function() "ORG-7"
+        Assert.InRange((API.appsWebApi.GetSrvTUTC(True) - Date.UtcNow).TotalMinutes, -1, 1)
+        Dim probe = "probe " & Guid.NewGuid().ToString()
+        API.appsWebApi.TraceErrorDirectly(New InvalidOperationException(probe))
+
+        Dim log = File.ReadAllText(Path.Combine(_folder, "traces.log"))
+        Assert.Contains("GetTimeTokenV3", log)
+        Assert.Contains(probe, log)
+        Assert.Contains("""Source"":""ORG-7""", log)
+    End Sub
+
+    <Fact>
+    Public Sub QueuedRequestIsHandedOutOnceAndItsResultRecorded()
+        Dim ci = JsonConvert.SerializeObject(New ClientInfoItem With {.Id = Guid.NewGuid(), .DatabaseID = "db1"})
+        Dim clientId = JsonConvert.DeserializeObject(Of ClientInfoItem)(ci).Id.ToString()
+        Directory.CreateDirectory(Path.Combine(_folder, "requests", clientId))
+        File.WriteAllText(Path.Combine(_folder, "requests", clientId, "1.json"), "{""type"":""DBConnection"",""data"":""select count(*) from EDMsgs""}")
+
+        Dim item As ServerRequestsItem
+        Using svc = API.apiiBOWebService.getConnection()
+            item = Assert.Single(svc.GetServerRequests("", Encode(ci), ""))
+            Assert.Equal(Sys_wellaTra_ServerRequestRequestTypes.DBConnection, item.type)
+            Assert.Equal("select count(*) from EDMsgs", item.data)
+            Assert.Empty(svc.GetServerRequests("", Encode(ci), ""))
+
+            item.status = Sys_wellaTra_ServerRequestRequestStatusTypes.Complite
+            svc.SetServerRequestsResult("", Encode(ci), Encode(JsonConvert.SerializeObject(item)))
+        End Using
+        Assert.True(File.Exists(Path.Combine(_folder, "results", clientId, item.id.ToString() & ".Complite.json")))
+    End Sub
+
+    <Fact>
+    Public Sub LicenceUseIsRefused()
+        Dim answer = API.appsWebApi.GetUsage(New IFenverelServiceSTUseProductMessage With {._GK = Guid.NewGuid().ToString(), .UseNumber = 1})
+        Assert.True(answer.IsError)
+        Assert.NotEmpty(answer.ErrorText)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateIsOfferedOnlyWhenANewerPackageIsServed()
+        Assert.False(API.AutoUpdate.Check("key", False).IsNeedToUpdate)
+
+        File.WriteAllBytes(Path.Combine(_folder, "updates", "99.0.0.0.zip"), {1, 2, 3})
+        Dim check = API.AutoUpdate.Check("key", False)
+        Assert.True(check.IsNeedToUpdate)
+        Assert.Equal(New Byte() {1, 2, 3}, New Net.WebClient().DownloadData(CType(check.UpdateInfo, IFenverelServiceSTUpdateInfo).Uri))
+    End Sub
+End Class
