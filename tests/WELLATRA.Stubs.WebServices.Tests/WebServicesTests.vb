@@ -11,20 +11,22 @@ Public Class StandIn
     Implements IDisposable
 
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "webservices-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly _process As Process
+    Private _process As Process
 
     Public Sub New()
         Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         While Not File.Exists(Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh"))
             dir = dir.Parent
         End While
-        ' Another test run may hold port 80 for a while.
-        Dim until = Date.Now.AddMinutes(2)
-        While PortTaken() AndAlso Date.Now < until
-            Threading.Thread.Sleep(500)
-        End While
-        _process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh") & """ """ & Folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        _process.StandardOutput.ReadLine()
+        ' Another test run may hold port 80 for a while: then the program exits before it says it
+        ' listens, and it is started again once the port is free.
+        Dim until = Date.Now.AddMinutes(3)
+        Do
+            While PortTaken() AndAlso Date.Now < until
+                Threading.Thread.Sleep(500)
+            End While
+            _process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh") & """ """ & Folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Loop While _process.StandardOutput.ReadLine() Is Nothing AndAlso Date.Now < until
     End Sub
 
     Private Shared Function PortTaken() As Boolean
