@@ -16,6 +16,8 @@ Public Class WorkTests
 
     Public Sub New(standIns As StandIns)
         _web = standIns.WebFolder
+        ' The SVH queries read dates as the Russian Windows the service runs on writes them.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ru-RU")
         ' One Alta database, one SVH database and one EDO folder.
         Dim cfg As New AppConfig
         cfg.DataBases.Add(Connection(New AltaDatabaseConfig With {.Name = "Alta"}, "Alta", #1/1/2025#))
@@ -95,7 +97,7 @@ Public Class WorkTests
         Assert.Equal(2, docs.Count)
         Assert.Contains("10702020/100625/0001234", docs(0))
         Assert.True(Alta.LastCheckDate >= #6/11/2025#)
-        Assert.NotEmpty(Received("SVHLoadA", "_mt"))
+        Assert.Contains("А123ВС77", Received("SVHLoadA", "_mt").Last())
         Assert.Contains("SVHSendDataALtaGTDs", Received("SVHLoadB", "_mt").Last())
         Assert.Contains("SVHSendDataAltaContatcts", Received("SVHLoadC", "_mt").Last())
         Assert.Contains("7701234567", Received("SVHLoadC", "_mt").Last())
@@ -159,7 +161,7 @@ Public Class WorkTests
         Work.DoWorkServerRequest(send)
         Work.DoWorkImportFromWELLATRA(send)
         Assert.True(send)
-        Assert.Contains("ООО Импорт", AltaSQL.MakeReguest(SVH, "SELECT name FROM CONTACT WHERE inn = '" & inn & "'"))
+        Assert.Contains("{""inn"":""" & inn & """,""name"":""ООО Импорт""}", AltaSQL.MakeReguest(SVH, "SELECT inn, name FROM CONTACT"))
         Dim r = Result(id)
         Assert.Equal(Sys_wellaTra_ServerRequestRequestStatusTypes.Complite, r.status)
         Assert.NotEqual(0, JArray.Parse(r.data)(0).Value(Of Integer)("contact"))
@@ -176,8 +178,14 @@ Public Class WorkTests
 
     <Fact>
     Public Sub DoWorkClearIndexDropsTheLoadMarkers()
+        ' The marker fills RecModify of new messages; once dropped, new messages get none.
         AltaSQL.GetEdDocsList(Alta, "", Alta.LastCheckDate)
+        AltaSQL.MakeReguest(Alta, "INSERT INTO EDMsgs (MessageType) VALUES ('TEST.0')")
         Assert.Equal(1, Work.DoWorkClearIndex())
+        AltaSQL.MakeReguest(Alta, "INSERT INTO EDMsgs (MessageType) VALUES ('TEST.1')")
+        Assert.DoesNotContain("""RecModify"":null", AltaSQL.MakeReguest(Alta, "SELECT RecModify FROM EDMsgs WHERE MessageType = 'TEST.0'"))
+        Assert.Contains("""RecModify"":null", AltaSQL.MakeReguest(Alta, "SELECT RecModify FROM EDMsgs WHERE MessageType = 'TEST.1'"))
+
         SVH.ConServerPasswordCriptDecript = "wrong"
         Assert.Equal(0, Work.DoWorkClearIndex())
     End Sub
