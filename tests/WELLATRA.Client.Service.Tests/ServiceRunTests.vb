@@ -44,7 +44,12 @@ Public Class ServiceRunTests
             Dim start As New ProcessStartInfo("mono-service", String.Format("-l:""{0}"" -d:""{1}"" ""{2}""", LockFile, _dir, Path.Combine(_dir, "WELLATRA.Client.Service.exe"))) With {.UseShellExecute = False}
             start.EnvironmentVariables("MONO_IOMAP") = "all"
             Process.Start(start).WaitForExit()
-            connect.Wait()
+            Try
+                connect.Wait()
+            Catch ex As AggregateException
+                [Stop]()
+                Throw
+            End Try
         End Sub
 
         Private ReadOnly Property LockFile As String
@@ -56,12 +61,12 @@ Public Class ServiceRunTests
         ''' <summary>Waits until the pipe told the text; False when it did not within the time.</summary>
         Function Told(text As String, Optional seconds As Integer = 20) As Boolean
             Dim until = Now.AddSeconds(seconds)
-            While Now < until
+            Do
                 SyncLock _messages
                     If _messages.Contains(text) Then Return True
                 End SyncLock
                 Thread.Sleep(100)
-            End While
+            Loop While Now < until
             Return False
         End Function
 
