@@ -303,7 +303,7 @@ Namespace Alta
             Using con As New SqlClient.SqlConnection(_dbConfig.ConServer)
                 con.Open()
                 Dim cmdRead As New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHPostPassIsNew, con) With {.CommandTimeout = 240}
-                cmdRead.FillParameters(_pass)
+                cmdRead.FillParameters(_pass, True)
                 ' The lookup returns the id of an existing pass. Nothing means the pass is new and
                 ' gets an id from SVHPostPassGetID.
                 _pass.id = cmdRead.ExecuteScalar
@@ -329,7 +329,7 @@ Namespace Alta
 
                 traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
 
-                cmdPost.FillParameters(_pass)
+                cmdPost.FillParameters(_pass, True)
 
                 cmdPost.ExecuteNonQuery()
 
