@@ -41,6 +41,9 @@ Public Class CalculatorService
 
         ' Open throws if the address cannot be registered, and Create does not catch it.
         serviceHost.Open()
+        ' Mono's ServiceHost.Open leaves an ambient transaction on the calling thread (the worker),
+        ' which every later SqlConnection.Open of the work loop would then try to enlist in.
+        System.Transactions.Transaction.Current = Nothing
 
     End Sub
 
