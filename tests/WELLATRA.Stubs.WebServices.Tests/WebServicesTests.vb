@@ -22,16 +22,16 @@ Public Class StandIn
         ' listens, and it is started again once the port is free.
         Dim until = Date.Now.AddMinutes(3)
         Do
-            While PortTaken() AndAlso Date.Now < until
+            While PortTaken(80) AndAlso Date.Now < until
                 Threading.Thread.Sleep(500)
             End While
             _process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh") & """ """ & Folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Loop While _process.StandardOutput.ReadLine() Is Nothing AndAlso Date.Now < until
     End Sub
 
-    Private Shared Function PortTaken() As Boolean
+    Friend Shared Function PortTaken(port As Integer) As Boolean
         Try
-            Using c As New Net.Sockets.TcpClient("127.0.0.1", 80)
+            Using c As New Net.Sockets.TcpClient("127.0.0.1", port)
                 Return True
             End Using
         Catch ex As Exception
@@ -46,8 +46,13 @@ Public Class StandIn
     End Sub
 End Class
 
+<CollectionDefinition("stand-in")>
+Public Class StandInCollection
+    Implements ICollectionFixture(Of StandIn)
+End Class
+
+<Collection("stand-in")>
 Public Class WebServicesTests
-    Implements IClassFixture(Of StandIn)
 
     Private ReadOnly _folder As String
 
