@@ -21,12 +21,15 @@ Public Class StandIn
         ' Another test run may hold port 80 for a while: then the program exits before it says it
         ' listens, and it is started again once the port is free.
         Dim until = Date.Now.AddMinutes(3)
+        Dim started As Boolean
         Do
             While PortTaken(80) AndAlso Date.Now < until
                 Threading.Thread.Sleep(500)
             End While
             _process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh") & """ """ & Folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Loop While _process.StandardOutput.ReadLine() Is Nothing AndAlso Date.Now < until
+            started = _process.StandardOutput.ReadLine() IsNot Nothing
+        Loop Until started OrElse Date.Now >= until
+        If Not started Then Throw New InvalidOperationException("The web services stand-in did not start: port 80 stays taken")
     End Sub
 
     Friend Shared Function PortTaken(port As Integer) As Boolean
@@ -40,7 +43,7 @@ Public Class StandIn
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _process.Kill()
+        If Not _process.HasExited Then _process.Kill()
         _process.WaitForExit()
         Directory.Delete(Folder, True)
     End Sub
