@@ -42,4 +42,18 @@ Public Class SettingsTests
         Assert.DoesNotContain("Plain", IO.File.ReadAllText(file))
         Assert.Equal("Plain", DataWorker(Of AppConfig).load(file, UseCrypt:=True).ClietnName)
     End Sub
+    <Fact>
+    Public Sub MissingSettingsFileGivesDefaultSettings()
+        Dim cfg = DataWorker(Of AppConfig).load(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".bin"), UseCrypt:=True)
+        Assert.Equal(15, cfg.ServiceCheckPeriod)
+        Assert.Empty(cfg.DataBases)
+    End Sub
+
+    <Fact>
+    Public Sub PipeMessageKeepsDefaultsForMissingFields()
+        Dim msg = NamedPipe.Message.Deserialize("{""Text"":""restart"",""Type"":2}")
+        Assert.Equal(NamedPipe.Message.Types.Command, msg.Type)
+        Assert.Equal("Notification", msg.ID)
+        Assert.Equal("restart", NamedPipe.Message.Deserialize(msg.Serialize()).Text)
+    End Sub
 End Class
