@@ -5,6 +5,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Mono.Data.Sqlite
 
@@ -25,13 +26,16 @@ Public Module Program
             If IO.File.Exists(file) Then Continue For
             Using con As New SqliteConnection("Data Source=" & file)
                 con.Open()
-                Using cmd As New SqliteCommand(IO.File.ReadAllText(script), con)
+                ' text columns compare without regard to case, as under SQL Server's usual case-insensitive collation
+                Dim sql = Regex.Replace(IO.File.ReadAllText(script), "\b(n?(var)?char\(\d+\)|uniqueidentifier)(?=[,)])", "$1 COLLATE NOCASE", RegexOptions.IgnoreCase)
+                Using cmd As New SqliteCommand(sql, con)
                     cmd.ExecuteNonQuery()
                 End Using
             End Using
         Next
 
         Dim listener As New TcpListener(IPAddress.Parse(settings.Element("Address").Value), CInt(settings.Element("Port").Value))
+        listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         listener.Start()
         Console.WriteLine("listening on {0}, data in {1}", listener.LocalEndpoint, DataFolder)
         Do

@@ -426,7 +426,7 @@ Friend Class TdsReader
     Public Function Value() As Object
         Dim type = B()
         Select Case type
-            Case &H26, &H68, &H6D, &H6E, &H6F, &H24
+            Case &H26, &H68, &H6D, &H6F, &H24
                 B()
                 Dim n = B()
                 If n = 0 Then Return DBNull.Value
@@ -435,7 +435,6 @@ Friend Class TdsReader
                     Case &H26 : Return If(n = 1, CLng(d(0)), If(n = 2, CLng(BitConverter.ToInt16(d, 0)), If(n = 4, CLng(BitConverter.ToInt32(d, 0)), BitConverter.ToInt64(d, 0))))
                     Case &H68 : Return d(0) <> 0
                     Case &H6D : Return If(n = 4, CDbl(BitConverter.ToSingle(d, 0)), BitConverter.ToDouble(d, 0))
-                    Case &H6E : Return If(n = 4, BitConverter.ToInt32(d, 0) / 10000D, ((CLng(BitConverter.ToInt32(d, 0)) << 32) Or BitConverter.ToUInt32(d, 4)) / 10000D)
                     Case &H6F
                         If n = 4 Then Return New Date(1900, 1, 1).AddDays(BitConverter.ToUInt16(d, 0)).AddMinutes(BitConverter.ToUInt16(d, 2))
                         Return New Date(1900, 1, 1).AddDays(BitConverter.ToInt32(d, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(d, 4) / 0.3))
@@ -451,21 +450,6 @@ Friend Class TdsReader
                 Dim m = Bytes(n - 1)
                 Array.Resize(m, 16)
                 Return New Decimal(BitConverter.ToInt32(m, 0), BitConverter.ToInt32(m, 4), BitConverter.ToInt32(m, 8), Not positive, CByte(scale))
-            Case &H28
-                Dim n = B()
-                If n = 0 Then Return DBNull.Value
-                Dim d = Bytes(3)
-                Return New Date(1, 1, 1).AddDays(d(0) Or (d(1) << 8) Or (d(2) << 16))
-            Case &H2A
-                Dim scale = B()
-                Dim n = B()
-                If n = 0 Then Return DBNull.Value
-                Dim d = Bytes(n)
-                Dim time As Long = 0
-                For i = n - 4 To 0 Step -1
-                    time = (time << 8) Or d(i)
-                Next
-                Return New Date(1, 1, 1).AddDays(d(n - 3) Or (d(n - 2) << 8) Or (d(n - 1) << 16)).AddTicks(time * CLng(10 ^ (7 - scale)))
             Case &HE7, &HEF, &HA7, &HAF, &HA5, &HAD
                 Dim maxLength = U16()
                 If type <> &HA5 AndAlso type <> &HAD Then Bytes(5)

@@ -23,6 +23,8 @@ Public Class SqlServerFixture
                 Threading.Thread.Sleep(200)
             End Try
         Next
+        Threading.Thread.Sleep(300)
+        If _server.HasExited Then Throw New InvalidOperationException("The SQL Server stand-in did not start (is port 1433 taken?)")
         PassIntegrityCheck()
     End Sub
 
@@ -41,7 +43,7 @@ Public Class SqlServerFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         SqlConnection.ClearAllPools()
-        _server.Kill()
+        If Not _server.HasExited Then _server.Kill()
         _server.WaitForExit()
         _server.Dispose()
         Directory.Delete(_data, True)

@@ -29,3 +29,6 @@ INSERT INTO CONTACT VALUES (111112, 1, '770123456789', 'ИП Иванов И.И.
 INSERT INTO PROP_ENT (id, nid, dateen, timeen, ncar, ntir, new1, contact, rec, aim, posted, postdate)
   VALUES (111111, 1, '2025-06-10 00:00:00', '09:15', 'А123ВС77', 'TIR-0001', 'ООО "Перевозчик"', 111111, 'ООО "Ромашка"', 'доставка груза', 1, '2025-06-10 09:20:00');
 INSERT INTO PROP_ENT1_SUB VALUES (111111, 'CMR-0001', '02015', 111112, 'ИП Иванов И.И.', '2025-06-09 00:00:00');
+INSERT INTO ED2Msgs VALUES ('3e2b4f5a-6b7c-4d8e-9fa0-b1c2d3e4f5a6', '4f3c5a6b-7c8d-4e9f-a0b1-c2d3e4f5a6b7', 'Уведомление о выпуске', 'CMN.13014',
+  'Выпуск разрешен', '2025-06-12 11:00:00', '2025-06-12 11:05:00', '10702020/120625/0001240',
+  CAST('<?xml version="1.0" encoding="utf-8"?><GTDReleaseNotif><GTDID>10702020/120625/0001240</GTDID></GTDReleaseNotif>' AS BLOB), 0);
