@@ -124,7 +124,7 @@ Friend Class SqliteRunner
             sql = trimmed.Substring(1, trimmed.Length - 2)
         End If
         ' parameter names are matched without regard to case, as under a case-insensitive collation
-        Return Regex.Replace(sql, "(?<!@)@(\w+)", Function(m) "@" & m.Groups(1).Value.ToLowerInvariant())
+        Return Regex.Replace(sql, "'[^']*'|(?<!@)@(\w+)", Function(m) If(m.Groups(1).Success, "@" & m.Groups(1).Value.ToLowerInvariant(), m.Value))
     End Function
 
     ' Index of the ")" closing the parenthesis opened just before start; quoted text is skipped.

@@ -42,6 +42,8 @@ Friend Class TdsSession
             Loop
         Catch ex As IOException
         Catch ex As SocketException
+        Catch ex As Exception
+            Console.Error.WriteLine(ex)
         Finally
             If _db IsNot Nothing Then _db.Dispose()
             _client.Close()
