@@ -62,7 +62,7 @@ Public Class AltaSVHTests
     End Sub
 
     <Fact>
-    Public Sub SVHPostPassInsertWritesANewPassWithItsPartitions()
+    Public Sub SVHPostPassInsertWritesANewPassAndUpdatesItWhenSentAgain()
         Dim pass As New ALtaPass With {.WELLATRA_ReciverINN = "7701234567", .nid = 7, .dateen = New Date(2026, 1, 15), .timeen = "14:05",
             .ncar = "В456ОР99", .ntir = "TIR-0002", .new1 = "ООО ""Перевозчик""", .rec = "неизвестно", .aim = "доставка груза"}
         pass.WELLATRA_Partion.Add(New ALtaPass.Partion With {.sub_id = "CMR-0002", .sub_tp = "02015", .trec = 111111, .tname = "ООО ""Ромашка""", .sub_date = "2026-01-14"})
@@ -76,5 +76,11 @@ Public Class AltaSVHTests
         Assert.Equal("ООО ""Ромашка""", row("rec").ToString())
         Assert.Equal(JTokenType.Null, row("dtir").Type)
         Assert.Equal("CMR-0002", Query("SELECT sub_id FROM dbo.PROP_ENT1_SUB WHERE main_id = 111112").Single()("sub_id").ToString())
+
+        ' sent again, the pass is updated and its partitions replaced
+        pass.ncar = "В789ОР99"
+        AltaSQLConnection.SVHPostPassInsert(SVH, pass)
+        Assert.Equal("В789ОР99", Query("SELECT ncar FROM dbo.PROP_ENT WHERE nid = 7").Single()("ncar").ToString())
+        Assert.Single(Query("SELECT sub_id FROM dbo.PROP_ENT1_SUB WHERE main_id = 111112"))
     End Sub
 End Class
