@@ -111,6 +111,7 @@ Public Interface IxPage
     End Class
 
     Delegate Sub NotificationEventHandler(_nt As NotificationMessage)
+    Event Notification As NotificationEventHandler
 
 End Interface
 Public Interface IFrameWindow

@@ -220,7 +220,7 @@ Partial Public Class PageTwiks
         End If
     End Sub
 
-    Public Event Notification As IxPage.NotificationEventHandler
+    Public Event Notification As IxPage.NotificationEventHandler Implements IxPage.Notification
 
 #Region "Menu Model"
     Public Property MenuMainHide As Boolean = True Implements IxPage.MenuMainHide

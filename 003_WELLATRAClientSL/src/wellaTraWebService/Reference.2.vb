@@ -479,17 +479,6 @@ Namespace wellaTraWebService
     End Class
     
     '''<summary>
-    '''Server side data 
-    '''</summary>
-    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Runtime.Serialization", "4.0.0.0"),  _
-     System.Runtime.Serialization.DataContractAttribute(Name:="SVHServerValues", [Namespace]:="http://schemas.datacontract.org/2004/07/WELLATRA.Web.Services"),  _
-     System.SerializableAttribute()>  _
-    Public Class SVHServerValues
-        Inherits WELLATRA.Client.SL.wellaTraWebService.CommonClientSettings
-    End Class
-    
-    '''<summary>
     '''Server Data for Trade Info
     '''</summary>
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
