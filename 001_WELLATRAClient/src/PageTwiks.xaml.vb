@@ -31,13 +31,14 @@ Partial Public Class PageTwiks
         Me.cShell.Visibility = Windows.Visibility.Collapsed
         RaiseEvent MenuChanged(Me)
         SharedObject.Load()
+        Me.DataContext = SharedObject.AppConfig
         tabCommon.IsSelected = True
 
         RefreshActivationInfo()
 
         ' Must run after SharedObject.Load so the snapshot matches the loaded config. btnSave does
         ' not renew it, so a later discard also reverts changes already saved on this page.
-        PreviosSettings = SharedObject.AppConfig.Clone
+        PreviosSettings = SharedObject.AppConfig.CloneJson
     End Sub
 
     Private Sub RefresVisible()

@@ -99,7 +99,7 @@ Public Class MainWindow
     ''' </summary>
     Private Sub _pipe_ServerMessage(msg As NamedPipe.Message) Handles _pipe.ServerMessage
         Dispatcher.BeginInvoke(Sub()
-                                   If msg.Text = "restart" Then
+                                   If msg.Type = NamedPipe.Message.Types.Fileload AndAlso msg.Text = "restart" Then
                                        Process.Start(Reflection.Assembly.GetExecutingAssembly.Location)
                                        Close()
                                    Else
