@@ -33,7 +33,7 @@ Public Class appsWebApi
 
                     Logging.SequrityWrite(log)
                     Dim d = New Apps.Shared.ErroDescription With {.Caller = Application.ApplicationName, .SourceID = Source.Invoke, .EventName = _ex.Message, .EventSource = _ex.Source, .Source = MOrkSKEY.Invoke}
-                    apps.TraceErrV2(New SimplyCryptAES().Encrypt(JsonConvert.SerializeObject(d), "<TRACE_ERROR_KEY>"), log)
+                    apps.TraceErrV2(New SimplyCryptAES().Encrypt(JsonConvert.SerializeObject(d), "TRACE_KEY_PLACEHOLDER"), log)
                     apps.Close()
                 End Using
             End If
@@ -151,7 +151,7 @@ Public Class appsWebApi
         Try
             Using apps = getConnection()
                 Dim tkn = Now.Ticks.ToString
-                Return New SimplyCryptAES().Decrypt(apps.GetTimeTokenV2(New SimplyCryptAES().Encrypt(tkn, "<TIME_TOKEN_REQUEST_KEY>")), "<TIME_TOKEN_RESPONSE_KEY>" + tkn)
+                Return New SimplyCryptAES().Decrypt(apps.GetTimeTokenV2(New SimplyCryptAES().Encrypt(tkn, "TIME_REQUEST_KEY_PLACEHOLDER")), "TIME_RESPONSE_KEY_PLACEHOLDER" + tkn)
 
             End Using
         Catch ex As Exception
@@ -167,7 +167,7 @@ Public Class appsWebApi
         Try
             Using apps = getConnection()
                 Dim tkn = Now.Ticks.ToString
-                Return CDate(New SimplyCryptAES().Decrypt(apps.GetTimeTokenV3(New SimplyCryptAES().Encrypt(tkn, "<TIME_TOKEN_REQUEST_KEY>")), "<TIME_TOKEN_RESPONSE_KEY>" + tkn))
+                Return CDate(New SimplyCryptAES().Decrypt(apps.GetTimeTokenV3(New SimplyCryptAES().Encrypt(tkn, "TIME_REQUEST_KEY_PLACEHOLDER")), "TIME_RESPONSE_KEY_PLACEHOLDER" + tkn))
 
             End Using
         Catch ex As Exception
@@ -194,7 +194,7 @@ Public Class appsWebApi
             Dim d = New Apps.Shared.ErroDescription With {.Caller = Application.ApplicationName, .SourceID = Source.Invoke, .EventName = _ex.Message, .EventSource = _ex.Source, .Source = MOrkSKEY.Invoke}
 
             Using apps = getConnection()
-                apps.TraceErrV2(New SimplyCryptAES().Encrypt(JsonConvert.SerializeObject(d), "<TRACE_ERROR_KEY>"), log)
+                apps.TraceErrV2(New SimplyCryptAES().Encrypt(JsonConvert.SerializeObject(d), "TRACE_KEY_PLACEHOLDER"), log)
             End Using
         Catch ex As Exception
             log &= ".....................................Ошибка передачи лога..................."
@@ -220,7 +220,7 @@ Public Class appsWebApi
             Dim _ret = New FenverelServiceST.IFenverelServiceSTUseProductResponce
 
             Dim apps = getConnection()
-            Return JsonConvert.DeserializeObject(Of FenverelServiceST.IFenverelServiceSTUseProductResponce)(New SimplyCryptAES().Decrypt(apps.UseProduct(New SimplyCryptAES().Encrypt(JsonConvert.SerializeObject(UPO), "<USAGE_KEY>")), "<USAGE_KEY>" + UPO._GK))
+            Return JsonConvert.DeserializeObject(Of FenverelServiceST.IFenverelServiceSTUseProductResponce)(New SimplyCryptAES().Decrypt(apps.UseProduct(New SimplyCryptAES().Encrypt(JsonConvert.SerializeObject(UPO), "USAGE_KEY_PLACEHOLDER")), "USAGE_KEY_PLACEHOLDER" + UPO._GK))
         Catch ex As Exception
             TraceErrorDirectly(ex)
         End Try
@@ -231,7 +231,7 @@ Public Class appsWebApi
         Try
 
             Using apps = getConnection(_timeout)
-                apps.traceLog(Application.ApplicationName, New SimplyCryptAES().Encrypt(MOrkSKEY.Invoke, "<TRACE_ERROR_KEY>"), _log)
+                apps.traceLog(Application.ApplicationName, New SimplyCryptAES().Encrypt(MOrkSKEY.Invoke, "TRACE_KEY_PLACEHOLDER"), _log)
             End Using
         Catch ex As Exception
 
@@ -241,7 +241,7 @@ Public Class appsWebApi
         Try
             Using apps = getConnection()
                 For Each kvp In _catch.ToArray
-                    apps.traceErr(Application.ApplicationName, New SimplyCryptAES().Encrypt(MOrkSKEY.Invoke, "<TRACE_ERROR_KEY>"), "ОТЛОЖЕННАЯ ОТПРАВКА-------------------" + kvp.Value)
+                    apps.traceErr(Application.ApplicationName, New SimplyCryptAES().Encrypt(MOrkSKEY.Invoke, "TRACE_KEY_PLACEHOLDER"), "ОТЛОЖЕННАЯ ОТПРАВКА-------------------" + kvp.Value)
                     _catch.Remove(kvp.Key)
                 Next
             End Using
