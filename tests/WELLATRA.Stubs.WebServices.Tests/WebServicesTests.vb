@@ -21,17 +21,20 @@ Public Class StandIn
         ' Another test run may hold port 80 for a while: then the program exits before it says it
         ' listens, and it is started again once the port is free.
         Dim until = Date.Now.AddMinutes(3)
+        Dim started As Boolean
         Do
-            While PortTaken() AndAlso Date.Now < until
+            While PortTaken(80) AndAlso Date.Now < until
                 Threading.Thread.Sleep(500)
             End While
             _process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(dir.FullName, "stubs", "WebServices", "start.sh") & """ """ & Folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Loop While _process.StandardOutput.ReadLine() Is Nothing AndAlso Date.Now < until
+            started = _process.StandardOutput.ReadLine() IsNot Nothing
+        Loop Until started OrElse Date.Now >= until
+        If Not started Then Throw New InvalidOperationException("The web services stand-in did not start: port 80 stays taken")
     End Sub
 
-    Private Shared Function PortTaken() As Boolean
+    Friend Shared Function PortTaken(port As Integer) As Boolean
         Try
-            Using c As New Net.Sockets.TcpClient("127.0.0.1", 80)
+            Using c As New Net.Sockets.TcpClient("127.0.0.1", port)
                 Return True
             End Using
         Catch ex As Exception
@@ -40,14 +43,19 @@ Public Class StandIn
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _process.Kill()
+        If Not _process.HasExited Then _process.Kill()
         _process.WaitForExit()
         Directory.Delete(Folder, True)
     End Sub
 End Class
 
+<CollectionDefinition("stand-in")>
+Public Class StandInCollection
+    Implements ICollectionFixture(Of StandIn)
+End Class
+
+<Collection("stand-in")>
 Public Class WebServicesTests
-    Implements IClassFixture(Of StandIn)
 
     Private ReadOnly _folder As String
 
