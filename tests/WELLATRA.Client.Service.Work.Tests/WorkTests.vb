@@ -99,6 +99,7 @@ Public Class WorkTests
         Assert.True(Alta.LastCheckDate >= #6/11/2025#)
         Assert.Contains("А123ВС77", Received("SVHLoadA", "_mt").Last())
         Assert.Contains("SVHSendDataALtaGTDs", Received("SVHLoadB", "_mt").Last())
+        Assert.Contains("<DT>10702020/120625/0001240</DT>", Received("SVHLoadB", "_mt").Last())
         Assert.Contains("SVHSendDataAltaContatcts", Received("SVHLoadC", "_mt").Last())
         Assert.Contains("7701234567", Received("SVHLoadC", "_mt").Last())
         Assert.True(SVH.LastCheckDate > Now.AddMinutes(-5))
