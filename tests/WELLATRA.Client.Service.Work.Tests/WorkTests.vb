@@ -120,6 +120,20 @@ Public Class WorkTests
     End Sub
 
     <Fact>
+    Public Sub RequestsRunOnTheThreadThatOpenedThe1CEndpoint()
+        ' The service's worker opens the 1C endpoint before its passes.
+        CalculatorService.Create()
+        Try
+            Dim id = Queue("DBConnection", "SELECT REGNUM FROM Docs")
+            Dim send = False
+            Work.DoWorkServerRequest(send)
+            Assert.Equal(Sys_wellaTra_ServerRequestRequestStatusTypes.Complite, Result(id).status)
+        Finally
+            CalculatorService.StopService()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FailingRequestsAreReportedWithTheirErrorStatus()
         Dim badSql = Queue("DBConnection", "SELECT * FROM NoSuchTable")
         Dim unknownFunc = Queue("System", "<data><func>nosuchfunc</func></data>")
