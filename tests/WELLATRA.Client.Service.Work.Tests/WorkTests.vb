@@ -147,13 +147,17 @@ Public Class WorkTests
     <Fact>
     Public Sub DeclarationRequestSendsItsDocumentsOrReportsNotFound()
         File.WriteAllText(Path.Combine(_web, "data", "GetEDCodes.json"), "{""Codes"":{""CMN.11043"":""Выпуск"",""CMN.11010"":""Регистрация""}}")
-        Dim found = Queue("Declaration", "<data><func>GetEdDocsListByGTDID</func><GTDID>10702020/110625/0001235</GTDID></data>")
+        Dim byDocid = Queue("Declaration", "<data><func>GetEdDocsListByDocid</func><docguid>8a2d3e4f-1e8c-4a8f-8b62-2c3d4e5f6071</docguid></data>")
+        Dim byGtd = Queue("Declaration", "<data><func>GetEdDocsListByGTDID</func><GTDID>10702020/100625/0001234</GTDID></data>")
         Dim missing = Queue("Declaration", "<data><func>GetEdDocsListByDocid</func><docguid>" & Guid.NewGuid().ToString() & "</docguid></data>")
         Dim before = Received("LoadEdDoc", "_message").Count
         Dim send = False
         Work.DoWorkServerRequest(send)
-        Assert.Equal("1", Result(found).data)
-        Assert.Contains("GTDRegistration", Received("LoadEdDoc", "_message").Skip(before).Single())
+        Assert.Equal("1", Result(byDocid).data)
+        Assert.Equal("1", Result(byGtd).data)
+        Dim sent = String.Join("", Received("LoadEdDoc", "_message").Skip(before))
+        Assert.Contains("GTDRegistration", sent)
+        Assert.Contains("GTDOutCustomsMark", sent)
         Assert.Equal(Sys_wellaTra_ServerRequestRequestStatusTypes.CompliteNotFound, Result(missing).status)
     End Sub
 
