@@ -45,7 +45,8 @@ Public Class NamedPipeServer(Of T As Class)
                 Try
                     w.WriteLine(line)
                     w.Flush()
-                Catch ex As IOException
+                Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ObjectDisposedException
+                    ' That client has gone: its reader closed the pipe at the end of its stream.
                     _clients.Remove(w)
                 End Try
             Next
