@@ -14,6 +14,7 @@ Partial Public Class Application
     Public Sub New()
         CheckCompiler()
         al()
+        TaskScheduler.CreateAutoRun()
     End Sub
 
     Public Shared Function RemoveDublicateAttributeRaw(_content) As String

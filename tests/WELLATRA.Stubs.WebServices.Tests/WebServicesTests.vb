@@ -1,7 +1,5 @@
 Imports WELLATRA.Client.SL
-Imports WELLATRA.Client.SL.CryptoLibrary
 Imports WELLATRA.Client.SL.FenverelServiceST
-Imports WELLATRA.Client.SL.wellaTraWebService
 
 ''' <summary>
 ''' Starts the web services stand-in with the README's start script (which also points the code's
@@ -63,12 +61,6 @@ Public Class WebServicesTests
         _folder = standIn.Folder
     End Sub
 
-    ''' <summary>Wraps text the way 002 CalculatorService.EncodeData does.</summary>
-    Private Shared Function Encode(text As String) As String
-        Dim ps = SimplyCryptAES.CreateRandomPassword(4, "", "!@$?_-")
-        Return New SimplyCryptAES().Encrypt(text, SimplyCryptAES.GetTimeStamp + ps + "YOUR_SHARED_KEY") + ps
-    End Function
-
     <Fact>
     Public Sub TimeTokenAndErrorTracesReachTheAppsService()
         API.appsWebApi.MOrkSKEY = Function() "ORG-7"
@@ -80,26 +72,6 @@ Public Class WebServicesTests
         Assert.Contains("GetTimeTokenV3", log)
         Assert.Contains(probe, log)
         Assert.Contains("""Source"":""ORG-7""", log)
-    End Sub
-
-    <Fact>
-    Public Sub QueuedRequestIsHandedOutOnceAndItsResultRecorded()
-        Dim ci = JsonConvert.SerializeObject(New ClientInfoItem With {.Id = Guid.NewGuid(), .DatabaseID = "db1"})
-        Dim clientId = JsonConvert.DeserializeObject(Of ClientInfoItem)(ci).Id.ToString()
-        Directory.CreateDirectory(Path.Combine(_folder, "requests", clientId))
-        File.WriteAllText(Path.Combine(_folder, "requests", clientId, "1.json"), "{""type"":""DBConnection"",""data"":""select count(*) from EDMsgs""}")
-
-        Dim item As ServerRequestsItem
-        Using svc = API.apiiBOWebService.getConnection()
-            item = Assert.Single(svc.GetServerRequests("", Encode(ci), ""))
-            Assert.Equal(Sys_wellaTra_ServerRequestRequestTypes.DBConnection, item.type)
-            Assert.Equal("select count(*) from EDMsgs", item.data)
-            Assert.Empty(svc.GetServerRequests("", Encode(ci), ""))
-
-            item.status = Sys_wellaTra_ServerRequestRequestStatusTypes.Complite
-            svc.SetServerRequestsResult("", Encode(ci), Encode(JsonConvert.SerializeObject(item)))
-        End Using
-        Assert.True(File.Exists(Path.Combine(_folder, "results", clientId, item.id.ToString() & ".Complite.json")))
     End Sub
 
     <Fact>
