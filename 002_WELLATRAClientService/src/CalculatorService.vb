@@ -89,7 +89,7 @@ Public Class CalculatorService
                 Using client = apiiBOWebService.getConnection(Nothing)
                     Dim ClientInfoItem = New ClientInfoItem With {.Id = SharedObject.AppConfig.License.PCGuid}
                     ClientInfoItem.DatabaseID = CStr([GetParam](cs, 3, OneSDatabaseConfig.Id.ToString()))
-                    ClientInfoItem.Application = System.Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
+                    ClientInfoItem.Application = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
 
                     Dim rec As New Services.ExchangeTypes.ExchangeMessages.OneS.DTListRequest
                     rec.msgType = "DTRequest"
@@ -155,18 +155,18 @@ Public Class CalculatorService
                     Else
                         ClientInfoItem.DatabaseID = OneSDatabaseConfig.Id.ToString()
                     End If
-                    ClientInfoItem.Application = System.Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
+                    ClientInfoItem.Application = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
 
                     Dim rec As New AutomationsMakeServicesOnDeclarationRiseClientData
                     If [cs].Count() > 1 Then
                         rec.INNs = New List(Of String) From {[cs](1)}
                     End If
-                    If cs.Count() > 4 Then
+                    If cs.Count() > 3 Then
                         ' Date.Parse uses the current culture. A date it cannot read throws,
                         ' and the caller gets code 99 rather than a partial request.
                         rec.LastReciveDate = Date.Parse([cs](3))
                     End If
-                    If cs.Count() > 5 Then
+                    If cs.Count() > 4 Then
                         rec.ReciveToDate = Date.Parse([cs](4))
                     End If
 
@@ -227,7 +227,7 @@ Public Class CalculatorService
                     End If
                     Dim ClientInfoItem = New ClientInfoItem With {.Id = SharedObject.AppConfig.License.PCGuid}
                     ClientInfoItem.DatabaseID = CStr([GetParam](pars, 2, OneSDatabaseConfig.Id.ToString()))
-                    ClientInfoItem.Application = System.Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
+                    ClientInfoItem.Application = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
 
                     ' Command names are matched case-sensitively. Anything unmatched falls
                     ' through to code 98.

@@ -73,6 +73,7 @@ Public Class WELLATRAClientService
             API.NPI.PushMsg("Ошибка  запуска службы", "wellaTra Клиент", SL.NamedPipe.Message.Types.Msg)
             API.appsWebApi.TraceErrorDirectly(New Exception("Ошибка компиляции"), "")
             Me.Stop()
+            Exit Sub
         End If
         SL.API.LibSecurity.testclass()
         API.LibSecurity.testclass()
@@ -181,9 +182,11 @@ Public Class WELLATRAClientService
     Private Sub StopServiceManual()
         API.NPI.PushMsg("Служба остановлена", "wellaTra Клиент", SL.NamedPipe.Message.Types.Msg)
         MyBase.OnStop()
-        webClientThread.Abort()
         ' Also makes BeforAltaApdate skip its warning about the running service.
         _isWork = False
+        ' A stop during a failed start finds no worker; an aborted worker never reaches its own StopService.
+        If webClientThread IsNot Nothing Then webClientThread.Abort()
+        CalculatorService.StopService()
 
 
     End Sub

@@ -58,6 +58,10 @@ Public Class OneSTests
         Dim answer = Call1C("GetBills", "K1#%7701234567")
         Assert.Equal("7701234567", answer.Element("request").Element("INNs").Value)
         Assert.Contains("7701234567", Recorded())
+        ' Key, INN, database id, then the period's start and end.
+        Dim period = Call1C("GetBills", "K1#%7701234567#%DB-2#%2026-12-01#%2026-12-15").Element("request")
+        Assert.StartsWith("2026-12-01", period.Element("LastReciveDate").Value)
+        Assert.StartsWith("2026-12-15", period.Element("ReciveToDate").Value)
     End Sub
 
     <Fact>
