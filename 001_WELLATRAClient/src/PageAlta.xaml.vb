@@ -35,40 +35,43 @@ Public Class PageAlta : Inherits xPage : Implements IxPage
     End Sub
 
     Private Sub RefreshServiceInfo()
-        Dim cs As New ServiceController
-        cs.ServiceName = "WELLATRAClientService"
-        ' Existence is checked through GetServices first, because reading Status on a service that
-        ' isn't installed throws InvalidOperationException.
-        Dim expectedDevice = ServiceController.GetServices().Where(Function(_s) _s.ServiceName = cs.ServiceName).Take(1).FirstOrDefault()
-        Dim isService As Boolean = Not expectedDevice Is Nothing
+        Using cs As New ServiceController
+            cs.ServiceName = "WELLATRAClientService"
+            ' Existence is checked through GetServices first, because reading Status on a service that
+            ' isn't installed throws InvalidOperationException.
+            Dim services = ServiceController.GetServices()
+            Dim expectedDevice = services.Where(Function(_s) _s.ServiceName = cs.ServiceName).Take(1).FirstOrDefault()
+            Dim isService As Boolean = Not expectedDevice Is Nothing
+            Array.ForEach(services, Sub(_s) _s.Dispose())
 
-        ' All four buttons are disabled first, so only the actions valid for the current state end
-        ' up enabled.
-        Me.btnSVCInstall.IsEnabled = False
-        Me.btnSVCUninstall.IsEnabled = False
-        Me.btnSVCStart.IsEnabled = False
-        Me.btnSVCStop.IsEnabled = False
+            ' All four buttons are disabled first, so only the actions valid for the current state end
+            ' up enabled.
+            Me.btnSVCInstall.IsEnabled = False
+            Me.btnSVCUninstall.IsEnabled = False
+            Me.btnSVCStart.IsEnabled = False
+            Me.btnSVCStop.IsEnabled = False
 
-        If Not isService Then
-            Me.btnSVCInstall.IsEnabled = True
-            c_tbStatus.Text = "Служба не установлена. Для корректной работы программы необходимо установить и запустить службу. Для инсталляции службы необходимо запустить программу под правами администратора."
-            Exit Sub
-        End If
+            If Not isService Then
+                Me.btnSVCInstall.IsEnabled = True
+                c_tbStatus.Text = "Служба не установлена. Для корректной работы программы необходимо установить и запустить службу. Для инсталляции службы необходимо запустить программу под правами администратора."
+                Exit Sub
+            End If
 
-        Me.btnSVCUninstall.IsEnabled = True
-        c_tbStatus.Text = "Служба установлена "
+            Me.btnSVCUninstall.IsEnabled = True
+            c_tbStatus.Text = "Служба установлена "
 
-        If cs.Status = ServiceControllerStatus.Stopped Then
-            Me.btnSVCStart.IsEnabled = True
-            c_tbStatus.Text += "и остановлена. Для корректной работы служба должна быть запущена на протяжении работы."
-        End If
+            If cs.Status = ServiceControllerStatus.Stopped Then
+                Me.btnSVCStart.IsEnabled = True
+                c_tbStatus.Text += "и остановлена. Для корректной работы служба должна быть запущена на протяжении работы."
+            End If
 
-        ' Any status other than Stopped, including pending or paused states, counts as working and
-        ' enables only Stop.
-        If cs.Status <> ServiceControllerStatus.Stopped Then
-            c_tbStatus.Text += " и работает."
-            Me.btnSVCStop.IsEnabled = True
-        End If
+            ' Any status other than Stopped, including pending or paused states, counts as working and
+            ' enables only Stop.
+            If cs.Status <> ServiceControllerStatus.Stopped Then
+                c_tbStatus.Text += " и работает."
+                Me.btnSVCStop.IsEnabled = True
+            End If
+        End Using
     End Sub
 
     Private Sub btnMenuChange_Click(sender As Object, e As Windows.RoutedEventArgs)
@@ -123,34 +126,38 @@ Public Class PageAlta : Inherits xPage : Implements IxPage
 
     Private Sub btnSVCStart_Click(sender As Object, e As Windows.RoutedEventArgs) Handles btnSVCStart.Click
 
-        Dim cs As New ServiceController
-        cs.ServiceName = "WELLATRAClientService"
-        ' Start is attempted only from Stopped. In any other state the click just refreshes the
-        ' buttons.
-        If cs.Status = ServiceControllerStatus.Stopped Then
-            Try
-                cs.Start()
-                ' Blocks the UI thread with no timeout until the service reports Running.
-                cs.WaitForStatus(ServiceControllerStatus.Running)
-            Catch ex As Exception
-                Call New DialogWindow().ShowMessage("Ошибка при попытки запуска службы. Произвести удаление службы из реестра? (служба должна быть остановлена, возможно потребуется перезагрузка)", "Ошибка работы со службой", DialogWindow.type.Danger, Nothing)
-            End Try
-        End If
+        Using cs As New ServiceController
+            cs.ServiceName = "WELLATRAClientService"
+            ' Start is attempted only from Stopped. In any other state the click just refreshes the
+            ' buttons.
+            If cs.Status = ServiceControllerStatus.Stopped Then
+                Try
+                    cs.Start()
+                    ' Blocks the UI thread until the service reports Running, at most 30 seconds; a
+                    ' timeout is shown like any other start error.
+                    cs.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
+                Catch ex As Exception
+                    Call New DialogWindow().ShowMessage("Ошибка при попытки запуска службы. Произвести удаление службы из реестра? (служба должна быть остановлена, возможно потребуется перезагрузка)", "Ошибка работы со службой", DialogWindow.type.Danger, Nothing)
+                End Try
+            End If
+        End Using
 
         RefreshServiceInfo()
     End Sub
 
     Private Sub btnSVCStop_Click(sender As Object, e As Windows.RoutedEventArgs) Handles btnSVCStop.Click
-        Dim cs As New ServiceController
-        cs.ServiceName = "WELLATRAClientService"
-        If cs.Status <> ServiceControllerStatus.Stopped Then
+        Using cs As New ServiceController
+            cs.ServiceName = "WELLATRAClientService"
+            If cs.Status <> ServiceControllerStatus.Stopped Then
 
-            Try
-                cs.Stop()
-                cs.WaitForStatus(ServiceControllerStatus.Stopped)
-            Catch ex As Exception
-            End Try
-        End If
+                Try
+                    cs.Stop()
+                    cs.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
+                Catch ex As Exception
+                    Call New DialogWindow().ShowMessage("Ошибка при попытки остановки службы.", "Ошибка работы со службой", DialogWindow.type.Danger, Nothing)
+                End Try
+            End If
+        End Using
 
         RefreshServiceInfo()
     End Sub
@@ -158,9 +165,10 @@ Public Class PageAlta : Inherits xPage : Implements IxPage
     Private Sub btnSVCBeforUpdate_Click(sender As Object, e As Windows.RoutedEventArgs) Handles btnSVCBeforUpdate.Click
 
         If (New DialogWindow).ShowAsk("ВНИМАНИЕ: Производить данную операцию нужно  только если, стандартное обновление выдало ошибку. Служба будет остановлена, а из базы будут удалены системные поля. Во избежании потери данных, прежде чем продолжить, закройте все рабочие версии программы. Далее нажмите продолжить. Произведите обновление базы дынных Альты. Запсутите службу. И только после этого продолжайте работу в Альте. Продолжить операцию?", "Обновление Альты", DialogWindow.type.Normal) = System.Windows.Forms.DialogResult.Yes Then
-            ' The stop runs and finishes first. If it fails silently, the database step below
-            ' still runs.
+            ' The stop runs and finishes first. If the service still runs afterwards (the stop
+            ' error is already shown), the database step below is skipped.
             btnSVCStop_Click(sender, e)
+            If Me.btnSVCStop.IsEnabled Then Exit Sub
 
             Service.WELLATRAClientService.BeforAltaApdate()
 

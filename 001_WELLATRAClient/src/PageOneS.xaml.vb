@@ -39,41 +39,44 @@ Partial Public Class PageOneS
     ''' missing service. An installed service gets Uninstall plus exactly one of Start or Stop.
     ''' </summary>
     Private Sub RefreshServiceInfo()
-        Dim _sControl As New System.ServiceProcess.ServiceController
-        _sControl.ServiceName = ("WELLATRAClientService")
+        Using _sControl As New System.ServiceProcess.ServiceController
+            _sControl.ServiceName = ("WELLATRAClientService")
 
-        ' The service is looked up by name among the installed services before Status is read,
-        ' because reading ServiceController.Status for a service that does not exist throws
-        ' InvalidOperationException.
-        Dim sExists = (From _s In System.ServiceProcess.ServiceController.GetServices() Where _s.ServiceName = _sControl.ServiceName Take 1).FirstOrDefault
-        btnSVCInstall.IsEnabled = False
-        btnSVCUninstall.IsEnabled = False
-        btnSVCStart.IsEnabled = False
-        btnSVCStop.IsEnabled = False
+            ' The service is looked up by name among the installed services before Status is read,
+            ' because reading ServiceController.Status for a service that does not exist throws
+            ' InvalidOperationException.
+            Dim services = System.ServiceProcess.ServiceController.GetServices()
+            Dim sExists = (From _s In services Where _s.ServiceName = _sControl.ServiceName Take 1).FirstOrDefault
+            Array.ForEach(services, Sub(_s) _s.Dispose())
+            btnSVCInstall.IsEnabled = False
+            btnSVCUninstall.IsEnabled = False
+            btnSVCStart.IsEnabled = False
+            btnSVCStop.IsEnabled = False
 
-        If sExists Is Nothing Then
-            btnSVCInstall.IsEnabled = True
-            c_tbStatus.Text = "Служба не установлена. Для корректной работы программы необходимо установить и запустить службу. Для инсталляции службы необходимо запустить программу под правами администратора."
-            Return
-        Else
-            btnSVCUninstall.IsEnabled = True
-            c_tbStatus.Text = "Служба установлена "
+            If sExists Is Nothing Then
+                btnSVCInstall.IsEnabled = True
+                c_tbStatus.Text = "Служба не установлена. Для корректной работы программы необходимо установить и запустить службу. Для инсталляции службы необходимо запустить программу под правами администратора."
+                Return
+            Else
+                btnSVCUninstall.IsEnabled = True
+                c_tbStatus.Text = "Служба установлена "
 
-            If _sControl.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
+                If _sControl.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
 
-                btnSVCStart.IsEnabled = True
-                c_tbStatus.Text &= "и остановлена. Для корректной работы служба должна быть запущена на протяжении работы."
+                    btnSVCStart.IsEnabled = True
+                    c_tbStatus.Text &= "и остановлена. Для корректной работы служба должна быть запущена на протяжении работы."
+
+                End If
+
+                ' Any state other than Stopped counts as working here, including pending or paused
+                ' states, and enables Stop.
+                If _sControl.Status <> ServiceProcess.ServiceControllerStatus.Stopped Then
+                    c_tbStatus.Text &= " и работает."
+                    btnSVCStop.IsEnabled = True
+                End If
 
             End If
-
-            ' Any state other than Stopped counts as working here, including pending or paused
-            ' states, and enables Stop.
-            If _sControl.Status <> ServiceProcess.ServiceControllerStatus.Stopped Then
-                c_tbStatus.Text &= " и работает."
-                btnSVCStop.IsEnabled = True
-            End If
-
-        End If
+        End Using
 
     End Sub
 
@@ -129,37 +132,39 @@ Partial Public Class PageOneS
     End Sub
 
     Private Sub btnSVCStart_Click(sender As Object, e As RoutedEventArgs) Handles btnSVCStart.Click
-        Dim _sControl As New System.ServiceProcess.ServiceController
-        _sControl.ServiceName = ("WELLATRAClientService")
+        Using _sControl As New System.ServiceProcess.ServiceController
+            _sControl.ServiceName = ("WELLATRAClientService")
 
-        ' Start is attempted only from Stopped. WaitForStatus has no timeout here, so it returns
-        ' only once the service reports Running.
-        If _sControl.Status = System.ServiceProcess.ServiceControllerStatus.Stopped Then
+            ' Start is attempted only from Stopped. WaitForStatus waits at most 30 seconds for the
+            ' service to report Running; a timeout is shown like any other start error.
+            If _sControl.Status = System.ServiceProcess.ServiceControllerStatus.Stopped Then
 
-            Try
-                _sControl.Start()
-                _sControl.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.Running)
-            Catch ex As Exception
-                ' Only a message is shown; the state is re-read below.
-                Call New DialogWindow().ShowMessage("Ошибка при попытки запуска службы. Произвести удаление службы из реестра? (служба должна быть остановлена, возможно потребуется перезагрузка)", "Ошибка работы со службой", DialogWindow.type.Danger, Nothing)
-            End Try
-        End If
+                Try
+                    _sControl.Start()
+                    _sControl.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
+                Catch ex As Exception
+                    ' Only a message is shown; the state is re-read below.
+                    Call New DialogWindow().ShowMessage("Ошибка при попытки запуска службы. Произвести удаление службы из реестра? (служба должна быть остановлена, возможно потребуется перезагрузка)", "Ошибка работы со службой", DialogWindow.type.Danger, Nothing)
+                End Try
+            End If
+        End Using
 
         RefreshServiceInfo()
     End Sub
 
     Private Sub btnSVCStop_Click(sender As Object, e As RoutedEventArgs) Handles btnSVCStop.Click
-        Dim _sControl As New System.ServiceProcess.ServiceController
-        _sControl.ServiceName = ("WELLATRAClientService")
+        Using _sControl As New System.ServiceProcess.ServiceController
+            _sControl.ServiceName = ("WELLATRAClientService")
 
-        If _sControl.Status <> System.ServiceProcess.ServiceControllerStatus.Stopped Then
-            Try
-                _sControl.Stop()
-                _sControl.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.Stopped)
-            Catch ex As Exception
-
-            End Try
-        End If
+            If _sControl.Status <> System.ServiceProcess.ServiceControllerStatus.Stopped Then
+                Try
+                    _sControl.Stop()
+                    _sControl.WaitForStatus(System.ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
+                Catch ex As Exception
+                    Call New DialogWindow().ShowMessage("Ошибка при попытки остановки службы.", "Ошибка работы со службой", DialogWindow.type.Danger, Nothing)
+                End Try
+            End If
+        End Using
 
 
         RefreshServiceInfo()
