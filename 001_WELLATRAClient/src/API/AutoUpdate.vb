@@ -25,8 +25,8 @@ Public Class AutoUpdate
 
         Public Property Exception As Exception = Nothing
         Public Property Text As String = Nothing
-        Public Property IsIndeterminate As Boolean = False
-        Public Property Value As Integer = 0
+        Public Property IsIndeterminate As Boolean? = Nothing
+        Public Property Value As Integer? = Nothing
     End Class
     Public Delegate Sub StatusChangeEventHandler(sender As Object, e As EventStatusArgs)
     Public Event StatusChange As StatusChangeEventHandler
@@ -105,7 +105,7 @@ Public Class AutoUpdate
                         Dim _file As New System.IO.FileInfo(iFile)
                         If _file.Name = "UPDData.update" Then Continue For
                         Dim i As Integer = 1
-                        While System.IO.File.Exists(_file.FullName & ".delete") Or (i < 20)
+                        While System.IO.File.Exists(_file.FullName & ".delete") AndAlso (i < 20)
                             Try
                                 System.IO.File.Delete(_file.FullName & ".delete")
                             Catch ex As Exception

@@ -13,7 +13,7 @@ Public Class appsWebApi
     Protected Friend Shared Source As Func(Of String) = Function()
                                                               Return "Не установлен"
                                                         End Function
-    Private Shared _catch As New Dictionary(Of String, String)
+    Private Shared _catch As New System.Collections.Concurrent.ConcurrentDictionary(Of String, String)
 
     Public Shared Sub TraceError(_ex As Exception)
 
@@ -198,15 +198,15 @@ Public Class appsWebApi
             End Using
         Catch ex As Exception
             log &= ".....................................Ошибка передачи лога..................."
-            log &= _ex.ToString
+            log &= ex.ToString
 
-            While _ex.InnerException IsNot Nothing
+            While ex.InnerException IsNot Nothing
                 log &= vbNewLine & "Inner Error "
                 log &= vbNewLine & "========="
-                log &= vbNewLine & _ex.InnerException.ToString
-                _ex = _ex.InnerException
+                log &= vbNewLine & ex.InnerException.ToString
+                ex = ex.InnerException
             End While
-            If Not _catch.ContainsKey(_ex.ToString) Then _catch.Add(_ex.ToString, log)
+            _catch.TryAdd(_ex.ToString, log)
             _timer.AutoReset = True
             _timer.Start()
 
@@ -242,7 +242,7 @@ Public Class appsWebApi
             Using apps = getConnection()
                 For Each kvp In _catch.ToArray
                     apps.traceErr(Application.ApplicationName, New SimplyCryptAES().Encrypt(MOrkSKEY.Invoke, "TRACE_KEY_PLACEHOLDER"), "ОТЛОЖЕННАЯ ОТПРАВКА-------------------" + kvp.Value)
-                    _catch.Remove(kvp.Key)
+                    _catch.TryRemove(kvp.Key, Nothing)
                 Next
             End Using
         Catch ex As Exception

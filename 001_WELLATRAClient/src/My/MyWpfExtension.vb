@@ -70,11 +70,15 @@ Namespace My
                     Else
                         s_WindowBeingCreated = New Global.System.Collections.Hashtable
                     End If
-                    ' The type is recorded before construction. A constructor that reads its own
-                    ' default instance then hits the check above and throws instead of recursing
+                    ' The type is recorded while the window is constructed. A constructor that reads its
+                    ' own default instance then hits the check above and throws instead of recursing
                     ' without end.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return Global.System.Activator.CreateInstance(Of T)()
+                    Try
+                        Return Global.System.Activator.CreateInstance(Of T)()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return instance
                 End If

@@ -71,11 +71,12 @@ Namespace Pages
             If tbSearch.Text.Length = 0 Then
                 e.Accepted = True
             Else
-                ' A row matches if any public property's text contains the search text, ignoring
-                ' case. Properties that are Nothing never match.
-                Dim props() As PropertyInfo = e.Item.GetType.GetProperties()
-                For Each prop As PropertyInfo In props
-                    Dim value As Object = prop.GetValue(e.Item, Nothing)
+                ' A row matches if any property's text contains the search text, ignoring case.
+                ' The properties are those the grid shows (a row view's columns, no indexers).
+                ' Properties that are Nothing never match.
+                Dim props As ComponentModel.PropertyDescriptorCollection = ComponentModel.TypeDescriptor.GetProperties(e.Item)
+                For Each prop As ComponentModel.PropertyDescriptor In props
+                    Dim value As Object = prop.GetValue(e.Item)
                     If value IsNot Nothing AndAlso value.ToString().ToLower.Contains(Me.tbSearch.Text.ToLower) Then
                         e.Accepted = True
                         Return

@@ -34,12 +34,12 @@ Namespace Pages
             If Not e.Text Is Nothing Then
                 Me.tb_Status.Text = e.Text
             End If
-            If Not e.Value = Nothing Then
-                Me.pb.Value = e.Value
+            If e.Value.HasValue Then
+                Me.pb.Value = e.Value.Value
             End If
 
-            If Not e.IsIndeterminate = Nothing Then
-                Me.pb.IsIndeterminate = e.IsIndeterminate
+            If e.IsIndeterminate.HasValue Then
+                Me.pb.IsIndeterminate = e.IsIndeterminate.Value
             End If
 
         End Sub
