@@ -135,23 +135,25 @@ Friend Class DataWorker(Of T)
         Try
             If UseCrypt = True Then
                 Dim _cripter = New CryptoLibrary.SimplyCryptAES()
-                ' Decrypts the file in place on disk. It is encrypted again after reading.
+                ' Decrypts the file in place on disk. It is encrypted again after reading, also
+                ' when reading fails.
                 _cripter.DecriptFile(_name, "<CRYPTO_KEY>")
             End If
         Catch ex As Exception
 
         End Try
 
-        Using objStream As Stream = File.OpenRead(_name)
-            ' load(Stream) closes the stream itself. The Using block then disposes it again.
-            _t = load(objStream)
-        End Using
-
-
-        If UseCrypt = True Then
-            Dim _cripter = New CryptoLibrary.SimplyCryptAES()
-            _cripter.EncryptFile(_name, "<CRYPTO_KEY>")
-        End If
+        Try
+            Using objStream As Stream = File.OpenRead(_name)
+                ' load(Stream) closes the stream itself. The Using block then disposes it again.
+                _t = load(objStream)
+            End Using
+        Finally
+            If UseCrypt = True Then
+                Dim _cripter = New CryptoLibrary.SimplyCryptAES()
+                _cripter.EncryptFile(_name, "<CRYPTO_KEY>")
+            End If
+        End Try
 
         Return _t
     End Function

@@ -46,9 +46,9 @@ Public Module DocumentExtensions
 
     <Extension()>
     Public Function ToStartOfTheDay(_value As DateTime) As DateTime
-        ' Hours, minutes and seconds are subtracted, so 14:35:20 becomes 00:00:00 on the same
-        ' date. Kind is unchanged.
-        _value = _value.AddSeconds(_value.Second * -1)
+        ' Hours, minutes, seconds and their fractions are subtracted, so 14:35:20.123 becomes
+        ' 00:00:00 on the same date. Kind is unchanged.
+        _value = _value.AddTicks((_value.Ticks Mod TimeSpan.TicksPerMinute) * -1)
         _value = _value.AddMinutes(_value.Minute * -1)
         _value = _value.AddHours(_value.Hour * -1)
         Return _value
@@ -182,9 +182,9 @@ Public Module DocumentExtensions
             Dim _item = m.Value
             Dim _rep = m.Value
             For Each ms As Match In Regex.Matches(_item, ReAtribusR)
-                ' An attribute is removed when its name occurs again later in the tag, so the last
-                ' occurrence is kept: <a x="1" x="2"> becomes <a x="2">.
-                _rep = Regex.Replace(_rep, "(" & Regex.Escape(ms.Value) & ")(?=(\s|.)*" & ms.Value.Split("=")(0) & ")", "")
+                ' An attribute is removed when its name occurs again later in the tag as an
+                ' attribute name, so the last occurrence is kept: <a x="1" x="2"> becomes <a x="2">.
+                _rep = Regex.Replace(_rep, "(" & Regex.Escape(ms.Value) & ")(?=(\s|.)*(?<=\s)" & Regex.Escape(ms.Value.Split("=")(0)) & "=)", "")
             Next
             If _item <> _rep Then
                 ' String.Replace changes every identical tag text in the content, not only this
@@ -305,7 +305,7 @@ Public Module DocumentExtensions
                                         End Try
                                         Return TypeDescriptor.GetConverter(GetType(T)).ConvertFromInvariantString(d)
                                     Catch ex As Exception
-                                        Return _defReturn
+                                        Return CType(CObj(_defReturn), T)
                                     End Try
                                 Else
                                     Return If(_defReturn, "")
@@ -347,8 +347,8 @@ Public Module DocumentExtensions
         Dim doc As New XDocument()
         Using writer As XmlWriter = doc.CreateWriter()
             element.WriteTo(writer)
-            Return doc.Root
         End Using
+        Return doc.Root
     End Function
 #End Region
 

@@ -31,9 +31,10 @@ Public Module SQLCommandExtensions
 
             Dim matchString As String = match.Value.Remove(0, 1)
 
-            ' The comparison with property names is case-sensitive.
-            If _prepearedProperties.Contains(matchString) Then
-                Dim _valueA = _type.GetProperty(matchString).GetValue(obj, Nothing)
+            ' The comparison with property names ignores case, since the generated commands
+            ' below are lowercased. A placeholder used twice is bound once.
+            If _prepearedProperties.Contains(matchString, StringComparer.OrdinalIgnoreCase) AndAlso Not items.Parameters.Contains(match.Value) Then
+                Dim _valueA = _type.GetProperty(matchString, BindingFlags.IgnoreCase Or BindingFlags.Public Or BindingFlags.Instance).GetValue(obj, Nothing)
 
                 If ConvertToDBNull Then
                     If TypeOf _valueA Is Boolean Then

@@ -11,7 +11,7 @@ Public Module SqlDataReaderExtensions
     <System.Runtime.CompilerServices.Extension()> _
     Public Function Def(Of T)(r As SqlDataReader, ord As Integer) As T
         Dim value = r.GetSqlValue(ord)
-        If value = DBNull.Value Then
+        If value Is DBNull.Value Then
             Return Nothing
         End If
         ' Values from GetSqlValue are SqlTypes that implement INullable.
@@ -29,7 +29,7 @@ Public Module SqlDataReaderExtensions
     <System.Runtime.CompilerServices.Extension()> _
     Public Function Val(Of T As Structure)(r As SqlDataReader, ord As Integer) As T?
         Dim value = r.GetSqlValue(ord)
-        If value = DBNull.Value Then
+        If value Is DBNull.Value Then
             Return Nothing
         End If
         Dim sqlNullable As System.Data.SqlTypes.INullable = CType(value, System.Data.SqlTypes.INullable)
@@ -46,7 +46,7 @@ Public Module SqlDataReaderExtensions
     <System.Runtime.CompilerServices.Extension()> _
     Public Function Ref(Of T As Class)(r As SqlDataReader, ord As Integer) As T
         Dim value = r.GetSqlValue(ord)
-        If value = DBNull.Value Then
+        If value Is DBNull.Value Then
             Return Nothing
         End If
         Dim sqlNullable As System.Data.SqlTypes.INullable = CType(value, System.Data.SqlTypes.INullable)

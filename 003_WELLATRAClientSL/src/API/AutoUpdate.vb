@@ -85,6 +85,7 @@ Namespace API
             ChangeProgress(Nothing, False, e.ProgressPercentage)
         End Sub
         Private Sub onUpdateDownloadComplite(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+            CType(sender, WebClient).Dispose()
             ChangeProgress(Nothing, True)
             If e.Error IsNot Nothing Then
                 ChangeStatus("ОШИБКА при обновлении", e.Error)
@@ -93,31 +94,36 @@ Namespace API
                 ChangeStatus("Установка обновления (создание временных файлов)")
 
                 ChangeStatus("Установка обновления (распаковка архива)")
-                Using zip = New Ionic.Zip.ZipFile(root & "\UPDData.update")
-                    zip.Password = "<zip-password>"
-                    For Each itm As String In zip.EntryFileNames
-                        If itm.LastOrDefault = "/" Then
-                            'futurefiderectory
-                        Else
-                            For Each p2 As String In Directory.GetFiles(root, itm, System.IO.SearchOption.AllDirectories)
-                                Dim fi = New FileInfo(p2)
-                                If fi.Name = "UPDData.update" Then Continue For
-                                Dim attempt = 1
-                                While File.Exists(fi.FullName & ".delete") Or attempt < 20
-                                    Try
-                                        File.Delete(fi.FullName & ".delete")
-                                    Catch ex As Exception
-                                        Thread.Sleep(1000)
-                                    End Try
-                                    attempt += 1
-                                End While
+                Try
+                    Using zip = New Ionic.Zip.ZipFile(root & "\UPDData.update")
+                        zip.Password = "<zip-password>"
+                        For Each itm As String In zip.EntryFileNames
+                            If itm.LastOrDefault = "/" Then
+                                'futurefiderectory
+                            Else
+                                For Each p2 As String In Directory.GetFiles(root, itm, System.IO.SearchOption.AllDirectories)
+                                    Dim fi = New FileInfo(p2)
+                                    If fi.Name = "UPDData.update" Then Continue For
+                                    Dim attempt = 1
+                                    While File.Exists(fi.FullName & ".delete") AndAlso attempt < 20
+                                        Try
+                                            File.Delete(fi.FullName & ".delete")
+                                        Catch ex As Exception
+                                            Thread.Sleep(1000)
+                                        End Try
+                                        attempt += 1
+                                    End While
 
-                                fi.MoveTo(fi.FullName & Microsoft.VisualBasic.Now.ToString("yyyyMMddhhmmss") & ".delete")
-                            Next
-                        End If
-                    Next
-                    zip.ExtractAll(root)
-                End Using
+                                    fi.MoveTo(fi.FullName & Microsoft.VisualBasic.Now.ToString("yyyyMMddhhmmss") & ".delete")
+                                Next
+                            End If
+                        Next
+                        zip.ExtractAll(root)
+                    End Using
+                Catch ex As Exception
+                    ChangeStatus("ОШИБКА при обновлении", ex)
+                    Return
+                End Try
                 ChangeStatus("Перезапуск программы")
                 RaiseEvent RestartRequest(Me)
                 Threading.Thread.Sleep(5000)

@@ -28,7 +28,7 @@ Namespace API
         Public Shared Function GetXMLNodeValue(Of T)(_node As Xml.XmlNode, _atrName As String, _defReturn As T, Optional _AsText As Boolean = False, Optional ThrowError As String = Nothing) As T
 
             Dim res = GetXMLNodeValue(_node, _atrName, Nothing, _AsText, ThrowError)
-            If res Is Nothing Then Return _defReturn
+            If _node.SelectSingleNode(xPathExta(_atrName, "")) Is Nothing Then Return _defReturn
 
 
 
@@ -53,9 +53,10 @@ Namespace API
 
         Public Shared Function GetXMLNodeValue(_node As Xml.XmlNodeList, _atrName As String, Optional _defReturn As String = Nothing, Optional _AsText As Boolean = False, Optional ThrowError As String = Nothing) As String
             For Each itm As Xml.XmlNode In _node
-                Dim res = GetXMLNodeValue(itm, _atrName, Nothing, _AsText, ThrowError)
-                If res IsNot Nothing Then Return res
+                Dim res = GetXMLNodeValue(itm, _atrName, Nothing, _AsText, Nothing)
+                If itm.SelectSingleNode(xPathExta(_atrName, "")) IsNot Nothing Then Return res
             Next
+            If ThrowError IsNot Nothing Then Throw New Exception(ThrowError)
             Return If(_defReturn Is Nothing, "", _defReturn)
         End Function
         Public Shared Function GetOrCreateXMLNode(_node As Xml.XmlNode, _atrName As String) As Xml.XmlNode
@@ -168,14 +169,15 @@ Namespace API
         Public Shared Function xPathExta(ByRef _xpath As String, Optional _where As String = "") As Object
             If _xpath.StartsWith("ens:") Then
                 _xpath = _xpath.Substring(4)
-                _xpath = System.Text.RegularExpressions.Regex.Replace(_xpath, "(([0-z]+\[.*\])|(\*\[.*\])|([0-z]+))", AddressOf xPathExtraPreMatch)
+                _xpath = System.Text.RegularExpressions.Regex.Replace(_xpath, "(([0-z]+\[.*?\])|(\*\[.*?\])|([0-z]+))", AddressOf xPathExtraPreMatch)
             End If
             Return _xpath & _where
         End Function
         Private Shared Overloads Function xPathExtraPreMatch(ByVal m As System.Text.RegularExpressions.Match) As String
             xPathExtraPreMatch = m.Value
-            Dim tmp = m.Value.Split(":")
-            xPathExtraPreMatch = "*[local-name()='" & tmp.Last & "']"
+            Dim p = If(m.Value.StartsWith("*"), -1, m.Value.IndexOf("["))
+            Dim tmp = If(p < 0, m.Value, m.Value.Substring(0, p)).Split(":")
+            xPathExtraPreMatch = "*[local-name()='" & tmp.Last & "']" & If(p < 0, "", m.Value.Substring(p))
         End Function
     End Class
 

@@ -138,12 +138,12 @@ Namespace API
                 End Using
             Catch ex As Exception
                 erro += ".....................................Ошибка передачи лога..................."
-                erro += _ex.ToString
-                While _ex.InnerException IsNot Nothing
+                erro += ex.ToString
+                While ex.InnerException IsNot Nothing
                     erro += vbNewLine & "Inner Error "
                     erro += vbNewLine & "========="
-                    erro += vbNewLine & _ex.InnerException.ToString
-                    _ex = _ex.InnerException
+                    erro += vbNewLine & ex.InnerException.ToString
+                    ex = ex.InnerException
                 End While
                 If Not _catch.ContainsKey(_ex.ToString) Then
                     _catch.Add(_ex.ToString(), erro)

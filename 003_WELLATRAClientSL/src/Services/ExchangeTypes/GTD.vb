@@ -166,7 +166,7 @@ Friend Class GTD
                     ' The item's resolution is matched by GoodsNumeric text. A missing
                     ' GoodsNumeric leaves Number at 0, so only a resolution numbered 0 would
                     ' match.
-                    Dim xmlResolution As Xml.XmlNode = positionXML.SelectSingleNodeExtra("ens://GTDOutGoodsResolution", $"[//*[local-name()='GoodsNumeric' and text()='{ gtdPartialItem.Number}' ]]")
+                    Dim xmlResolution As Xml.XmlNode = positionXML.SelectSingleNodeExtra("ens://GTDOutGoodsResolution", $"[.//*[local-name()='GoodsNumeric' and text()='{ gtdPartialItem.Number}' ]]")
 
                     If xmlResolution IsNot Nothing Then
                         gtdPartialItem.CustomStatusCode = xmlResolution.GetXMLNodeValue(Of Integer)("ens:.//DecisionCode", 99, False, Nothing)
@@ -252,11 +252,11 @@ Friend Class GTD
                 Dim Cu As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
                 debug.AddTextLine("separator " + Cu.NumberFormat.NumberDecimalSeparator, False)
                 debug.AddTextLine("Информация р поддоне " + _xmlPlaceDescription, False)
-                debug.AddTextLine("Регекс (?:(?:вес)*(?:\D)*(?: с )(?:\D)*(?:поддон)(?:\D)*(?:вес)*(?:\W)*)((?:\d)*\.*(?:\d)*)", False)
+                debug.AddTextLine("Регекс (?:(?:вес)*(?:\D)*(?: с )(?:\D)*(?:поддон)(?:\D)*(?:вес)*(?:\W)*)((?:\d)*[\.\,]*(?:\d)*)", False)
                 ' The text is lowercased first. This pattern needs " с " followed by "поддон", and
                 ' group 1 captures the trailing number. Group 0 always holds letters, so it never
                 ' parses, and only group 1 can give a value.
-                Dim regec = Regex.Match(_xmlPlaceDescription.ToLower, "(?:(?:вес)*(?:\D)*(?: с )(?:\D)*(?:поддон)(?:\D)*(?:вес)*(?:\W)*)((?:\d)*\.*(?:\d)*)", RegexOptions.Compiled)
+                Dim regec = Regex.Match(_xmlPlaceDescription.ToLower, "(?:(?:вес)*(?:\D)*(?: с )(?:\D)*(?:поддон)(?:\D)*(?:вес)*(?:\W)*)((?:\d)*[\.\,]*(?:\d)*)", RegexOptions.Compiled)
                 If regec.Success Then
                     For Each m In regec.Groups
                         Dim Res As Decimal = 0
@@ -279,7 +279,7 @@ Friend Class GTD
                 ' This is reached when the first pattern fails or its capture is empty. The looser
                 ' pattern only needs "поддон" before the number.
                 debug.AddTextLine("regex 2", False)
-                Dim regec2 = Regex.Match(_xmlPlaceDescription.ToLower, "(?:вес)*(?:поддон(?:\D)*(?:вес)*)(?:\D)*((?:\d)*\.*(?:\d)*)", RegexOptions.Compiled)
+                Dim regec2 = Regex.Match(_xmlPlaceDescription.ToLower, "(?:вес)*(?:поддон(?:\D)*(?:вес)*)(?:\D)*((?:\d)*[\.\,]*(?:\d)*)", RegexOptions.Compiled)
                 If regec2.Success Then
                     For Each m In regec2.Groups
                         Dim Res As Decimal = 0
