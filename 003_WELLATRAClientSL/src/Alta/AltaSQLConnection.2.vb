@@ -333,27 +333,39 @@ Namespace Alta
 
                 cmdPost.ExecuteNonQuery()
 
-                ' Partition rows are cleared after the pass row is written, then reinserted from
-                ' _pass. Partitions missing from _pass are dropped from the database.
-                cmdPost = New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHPostPassPartionClear, con) With {.CommandTimeout = 240}
-
-                traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
-
-                cmdPost.FillParameters(_pass)
-
+                ' The clear and the inserts run in one transaction, so a failed insert keeps the
+                ' stored partitions.
+                cmdPost = New SqlClient.SqlCommand("BEGIN TRANSACTION", con)
                 cmdPost.ExecuteNonQuery()
-
-                ' Each partition carries the pass id set above. It must be assigned before
-                ' FillParameters reads it.
-                For Each Partion As AltaPass.Partion In _pass.WELLATRA_Partion
-                    cmdPost = New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHPostPassPartionInsert, con) With {.CommandTimeout = 240}
+                Try
+                    ' Partition rows are cleared after the pass row is written, then reinserted from
+                    ' _pass. Partitions missing from _pass are dropped from the database.
+                    cmdPost = New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHPostPassPartionClear, con) With {.CommandTimeout = 240}
 
                     traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
 
-                    cmdPost.FillParameters(Partion)
+                    cmdPost.FillParameters(_pass)
 
                     cmdPost.ExecuteNonQuery()
-                Next
+
+                    ' Each partition carries the pass id set above. It must be assigned before
+                    ' FillParameters reads it.
+                    For Each Partion As AltaPass.Partion In _pass.WELLATRA_Partion
+                        cmdPost = New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHPostPassPartionInsert, con) With {.CommandTimeout = 240}
+
+                        traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
+
+                        cmdPost.FillParameters(Partion)
+
+                        cmdPost.ExecuteNonQuery()
+                    Next
+                Catch
+                    cmdPost = New SqlClient.SqlCommand("ROLLBACK TRANSACTION", con)
+                    cmdPost.ExecuteNonQuery()
+                    Throw
+                End Try
+                cmdPost = New SqlClient.SqlCommand("COMMIT TRANSACTION", con)
+                cmdPost.ExecuteNonQuery()
 
             End Using
 
@@ -377,14 +389,14 @@ Namespace Alta
 
             _pass.id = regmain
 
-            _pass.WELLATRA_Partion.AsParallel.ForAll(Sub(Partion As AltaPassRegistration.Partion)
+            _pass.WELLATRA_Partion.ForEach(Sub(Partion As AltaPassRegistration.Partion)
                                                     Partion.main_id = regmain
                                                     Partion.id_int = partionId
                                                     partionId += 1
                                                 End Sub)
 
             _pass.WELLATRA_Partion.ForEach(Sub(Partion As AltaPassRegistration.Partion)
-                                          Partion.WELLATRA_Goods.AsParallel.ForAll(
+                                          Partion.WELLATRA_Goods.ForEach(
                                                   Sub(Good As AltaPassRegistration.Good)
                                                       Good.id_int = goodid
                                                       Good.main_id = regmain
@@ -431,36 +443,48 @@ Namespace Alta
                 Dim cmdPost As SqlClient.SqlCommand
 
                 If isNew Then
-
-                    cmdPost = New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassRegisterInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
-
-
-                    traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
-
-                    cmdPost.FillParameters(_pass)
-
+                    ' The registration, its partitions and goods are written in one transaction, so a
+                    ' failed insert leaves no part of it behind.
+                    cmdPost = New SqlClient.SqlCommand("BEGIN TRANSACTION", con)
                     cmdPost.ExecuteNonQuery()
+                    Try
 
-                    For Each Partion As AltaPassRegistration.Partion In _pass.WELLATRA_Partion
-                        cmdPost = New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassRegisterPartionInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
+                        cmdPost = New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassRegisterInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
+
 
                         traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
 
-                        cmdPost.FillParameters(Partion)
+                        cmdPost.FillParameters(_pass)
 
                         cmdPost.ExecuteNonQuery()
-                        ' Goods are written after their partition row, inside the partition loop.
-                        For Each Good As AltaPassRegistration.Good In Partion.WELLATRA_Goods
 
-                            cmdPost = New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassRegisterGoodInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
+                        For Each Partion As AltaPassRegistration.Partion In _pass.WELLATRA_Partion
+                            cmdPost = New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassRegisterPartionInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
 
                             traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
 
-                            cmdPost.FillParameters(Good)
+                            cmdPost.FillParameters(Partion)
 
                             cmdPost.ExecuteNonQuery()
+                            ' Goods are written after their partition row, inside the partition loop.
+                            For Each Good As AltaPassRegistration.Good In Partion.WELLATRA_Goods
+
+                                cmdPost = New SqlClient.SqlCommand(If(isNew, SQLRequest.Q_AltaSVHPostPassRegisterGoodInsert, SQLRequest.Q_AltaSVHPostPassUpdate), con) With {.CommandTimeout = 240}
+
+                                traceInfo.AddTextLine("ТЕКСТ Запроса" & cmdPost.CommandText)
+
+                                cmdPost.FillParameters(Good)
+
+                                cmdPost.ExecuteNonQuery()
+                            Next
                         Next
-                    Next
+                    Catch
+                        cmdPost = New SqlClient.SqlCommand("ROLLBACK TRANSACTION", con)
+                        cmdPost.ExecuteNonQuery()
+                        Throw
+                    End Try
+                    cmdPost = New SqlClient.SqlCommand("COMMIT TRANSACTION", con)
+                    cmdPost.ExecuteNonQuery()
                 End If
 
             End Using

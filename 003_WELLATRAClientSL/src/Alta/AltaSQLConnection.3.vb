@@ -71,22 +71,34 @@ Namespace Alta
                 cmd.FillParameters(_pass, True)
                 cmd.ExecuteNonQuery()
 
-                cmd = New SqlCommand("", CON) With {.CommandTimeout = 240}
-                ' All stored lots for this pass are deleted before the current ones are inserted.
-                ' The list replaces them rather than merging, so an empty list leaves the pass
-                ' with no lots. @id comes from the pass itself.
-                cmd.CommandText = cmd.UniversalDeleteCommand(_pass, "PROP_EXT1_SUB", String.Format("{0}=@id", "main_id"))
-                traceInfo.AddTextLine("ТЕКСТ Запроса" & cmd.CommandText, True)
-                cmd.FillParameters(_pass, True)
+                ' The delete and the inserts run in one transaction, so a failed insert keeps the
+                ' stored lots.
+                cmd = New SqlCommand("BEGIN TRANSACTION", CON)
                 cmd.ExecuteNonQuery()
-
-                For Each x In _pass.WELLATRA_Partion
+                Try
                     cmd = New SqlCommand("", CON) With {.CommandTimeout = 240}
-                    cmd.CommandText = cmd.UniversalInsertCommand(x, "PROP_EXT1_SUB")
+                    ' All stored lots for this pass are deleted before the current ones are inserted.
+                    ' The list replaces them rather than merging, so an empty list leaves the pass
+                    ' with no lots. @id comes from the pass itself.
+                    cmd.CommandText = cmd.UniversalDeleteCommand(_pass, "PROP_EXT1_SUB", String.Format("{0}=@id", "main_id"))
                     traceInfo.AddTextLine("ТЕКСТ Запроса" & cmd.CommandText, True)
-                    cmd.FillParameters(x, True)
+                    cmd.FillParameters(_pass, True)
                     cmd.ExecuteNonQuery()
-                Next
+
+                    For Each x In _pass.WELLATRA_Partion
+                        cmd = New SqlCommand("", CON) With {.CommandTimeout = 240}
+                        cmd.CommandText = cmd.UniversalInsertCommand(x, "PROP_EXT1_SUB")
+                        traceInfo.AddTextLine("ТЕКСТ Запроса" & cmd.CommandText, True)
+                        cmd.FillParameters(x, True)
+                        cmd.ExecuteNonQuery()
+                    Next
+                Catch
+                    cmd = New SqlCommand("ROLLBACK TRANSACTION", CON)
+                    cmd.ExecuteNonQuery()
+                    Throw
+                End Try
+                cmd = New SqlCommand("COMMIT TRANSACTION", CON)
+                cmd.ExecuteNonQuery()
 
             End Using
 

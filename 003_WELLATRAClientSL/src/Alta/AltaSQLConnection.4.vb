@@ -160,6 +160,8 @@ Partial Public Class AltaSQLConnection
         Dim da As New SqlDataAdapter(comm)
         Dim ret As New DataTable
         da.Fill(ret)
+        ' Passes whose recipients this query already rebuilds, so later rows of the same pass add to them.
+        Dim rebuilt As New HashSet(Of String)
         For Each rowON In ret.Rows
             ' Rows marked "*" in f_into are left out of dispatching.
             If (GetValueOrDefault(Of String)(rowON("f_into"), "") = "*") Then
@@ -184,7 +186,7 @@ Partial Public Class AltaSQLConnection
             Dim pass_id = FindPassID("", new_subRows_detail.ConsignmentID)
             If (_outData.ContainsKey(pass_id)) Then
                 item = _outData.Item(pass_id)
-                item.Recivers.Clear()
+                If rebuilt.Add(pass_id) Then item.Recivers.Clear()
             Else
                 'Если пропуска не найдено в выходной коллекции, то создаем пустой пропуск, чтобы работать с ним, как со всеми остальными
                 item = GetPassItem(connection, "", new_subRows_detail.ConsignmentID, _traceInfo)
@@ -194,6 +196,7 @@ Partial Public Class AltaSQLConnection
                     Throw New Exception("Пропуск не найден")
                 End If
                 _outData.Add(pass_id, item)
+                rebuilt.Add(pass_id)
             End If
 
             new_subRows_detail.PassID = item.PassID

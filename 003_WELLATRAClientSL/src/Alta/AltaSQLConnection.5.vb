@@ -38,6 +38,8 @@ Namespace Alta
                     ri.PassID_Prefix = obj.Value.PassID_Prefix
                     obj.Value.Recivers.Add(ri)
                 Next
+                adapter.Dispose()
+                command2.Dispose()
             Next
         End Sub
 
@@ -236,6 +238,8 @@ Namespace Alta
             Dim adapter As New SqlClient.SqlDataAdapter(command2)
             Dim table As New DataTable
             adapter.Fill(table)
+            adapter.Dispose()
+            command2.Dispose()
             For Each row In table.Rows()
 
                 ' The outer query only supplies consignment IDs; the exit details come from a
@@ -281,6 +285,7 @@ Namespace Alta
                     Next
                 End If
                 adapter2.Dispose()
+                command2.Dispose()
                 table2.Dispose()
             Next
         End Sub

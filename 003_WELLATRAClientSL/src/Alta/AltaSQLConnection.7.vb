@@ -24,7 +24,7 @@ Partial Public Class AltaSQLConnection
         ''' NULL, which is why the message queries fall back with IsNull.
         ''' </summary>
         Friend Shared Q_CreateLoadMarker As String = "BEGIN TRANSACTION;  " & _
-                                                "ALTER TABLE dbo.EDMsgs ADD RecModify datetime NULL; GO; " & _
+                                                "ALTER TABLE dbo.EDMsgs ADD RecModify datetime NULL; " & _
                                             "ALTER TABLE dbo.EDMsgs ADD CONSTRAINT DF_EDMsgs_RecModify DEFAULT getdate() FOR RecModify; COMMIT;"
 
 
@@ -304,7 +304,7 @@ Partial Public Class AltaSQLConnection
         Friend Shared Q_AltaSVHGetContactData As String = "SELECT inn, name FROM dbo.CONTACT WHERE (inn <> '') AND (postdate >= @filterdate) ORDER BY inn".ToLower
 
 #End Region
-        Friend Shared Q_SELECT_SCOPE_IDENTITY As String = "SELECT SCOPE_IDENTITY".ToLower
+        Friend Shared Q_SELECT_SCOPE_IDENTITY As String = "SELECT SCOPE_IDENTITY()".ToLower
 
     End Class
 

@@ -128,7 +128,7 @@ Partial Public Class AltaSQLConnection
 
             Using _Server = New SqlConnection(_dbConfig.ConServer)
                 Using _Server2 = New SqlConnection(_dbConfig.ConServer)
-                    Dim _EDDocsCommand = New SqlCommand(_SQL.Replace("@MT", _MT), _Server)
+                    Dim _EDDocsCommand = BindMessageTypes(New SqlCommand(_SQL, _Server), _MT)
                     _EDDocsCommand.Parameters.AddWithValue("@IODT", _IODT)
                     _EDDocsCommand.CommandTimeout = 240
                     _trace.AddTextLine("ТЕКСТ Запроса" & _EDDocsCommand.CommandText, True)
@@ -182,7 +182,7 @@ Partial Public Class AltaSQLConnection
         Dim _SQL As String = SQLRequest.Q_GetEdMsgs.Replace("[#EDBlobDB#]", _AltaEDBlobID)     'Собираем выборку из формируемой таблицы
 
         Using _Server = New SqlConnection(_dbConfig.ConServer)
-            Dim _EDDocsCommand = New SqlCommand(_SQL.Replace("@MT", _MT), _Server)
+            Dim _EDDocsCommand = BindMessageTypes(New SqlCommand(_SQL, _Server), _MT)
             _EDDocsCommand.Parameters.AddWithValue("@IODT", _IODT)
             _EDDocsCommand.CommandTimeout = 120
             _traceInfo &= vbCrLf & "ТЕКСТ Запроса" & _EDDocsCommand.CommandText
@@ -214,7 +214,7 @@ Partial Public Class AltaSQLConnection
         Dim _SQL As String = SQLRequest.Q_GetMsgsSmplByDocid.Replace("[#EDBlobDB#]", _AltaEDBlobID)
         Using _Server = New SqlConnection(_dbConfig.ConServer)
             Using _Server2 = New SqlConnection(_dbConfig.ConServer)
-                Dim _EDDocsCommand = New SqlCommand(_SQL.Replace("@MT", _MT), _Server)
+                Dim _EDDocsCommand = BindMessageTypes(New SqlCommand(_SQL, _Server), _MT)
                 _EDDocsCommand.Parameters.AddWithValue("@docguid", docguid)
                 _EDDocsCommand.CommandTimeout = 120
 
@@ -242,6 +242,19 @@ Partial Public Class AltaSQLConnection
             End Using
         End Using
         Return _items
+    End Function
+
+    ''' <summary>
+    ''' Binds each code of a message type list such as "( 'CMN.11043', 'CMN.11010')" as a parameter
+    ''' of its own (@MT0, @MT1, ...) in place of @MT.
+    ''' </summary>
+    Private Shared Function BindMessageTypes(command As SqlCommand, _MT As String) As SqlCommand
+        Dim codes = _MT.Trim.TrimStart("("c).TrimEnd(")"c).Split({","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(code) code.Trim.Trim("'"c)).ToList
+        command.CommandText = command.CommandText.Replace("@MT", "(" & String.Join(",", codes.Select(Function(code, i) "@MT" & i)) & ")")
+        For i = 0 To codes.Count - 1
+            command.Parameters.AddWithValue("@MT" & i, codes(i))
+        Next
+        Return command
     End Function
 
     Public Shared Function GetEdDocsListByDocidSimple(_dbConfig As AltaCommoneDatabaseConfig, docguid As String, Optional ByRef _traceInfo As String = "") As List(Of XmlDocument)
