@@ -29,7 +29,7 @@ Partial Public Class Application
             For Each sm As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(node_raw, rgxParam) 'перебираем все атрибуты
                 ' Drops an attribute when the same name occurs later in the tag, so the last
                 ' occurrence is the one kept.
-                newRaw = System.Text.RegularExpressions.Regex.Replace(newRaw, "(" & sm.Value & ")(?=(\s|.)*" & sm.Value.Split("=")(0) & ")", "")
+                newRaw = System.Text.RegularExpressions.Regex.Replace(newRaw, "(" & System.Text.RegularExpressions.Regex.Escape(sm.Value) & ")(?=[\s\S]*(?<![\w:])" & System.Text.RegularExpressions.Regex.Escape(sm.Value.Split("=")(0)) & "=)", "")
             Next
             ' String.Replace changes every identical tag in the content, not only this match.
             new_content = new_content.Replace(node_raw, newRaw)

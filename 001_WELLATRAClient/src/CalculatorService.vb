@@ -83,10 +83,10 @@ Public Class CalculatorService
                     If parsedString.Count > 1 Then
                         ClientData.INNs = New String() {parsedString(1)}
                     End If
-                    If parsedString.Count > 4 Then
+                    If parsedString.Count > 3 Then
                         ClientData.LastReciveDate = DateTime.Parse(parsedString(3))
                     End If
-                    If parsedString.Count > 5 Then
+                    If parsedString.Count > 4 Then
                         ClientData.ReciveToDate = DateTime.Parse(parsedString(4))
                     End If
 
@@ -120,7 +120,7 @@ Public Class CalculatorService
                 Using srvClient As wellaTraWebService.WebServiceClient = API.apiiBOWebService.getConnection(Nothing)
                     Dim clientInfo As New wellaTraWebService.ClientInfoItem
                     clientInfo.Id = SL.SharedObject.AppConfig.License.PCGuid
-                    clientInfo.DatabaseID = CStr(GetParam(parsedString, 3, m_Db.Id.ToString))
+                    clientInfo.DatabaseID = m_Db.Id.ToString
                     clientInfo.Application = Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
                     Dim plmsg As New Services.ExchangeTypes.ExchangeMessages.OneS.DTListRequest
                     plmsg.msgType = "DTRequest"

@@ -138,7 +138,7 @@ Public Module DocumentExtensions
             Dim originTag = tag.Value
             Dim tagValue = tag.Value
             For Each attr As Match In Text.RegularExpressions.Regex.Matches(originTag, attrPattern)
-                tagValue = Text.RegularExpressions.Regex.Replace(tagValue, "(" & attr.Value & ")(?=(\s|.)*" & attr.Value.Split("=")(0) & ")", "")
+                tagValue = Text.RegularExpressions.Regex.Replace(tagValue, "(" & Regex.Escape(attr.Value) & ")(?=[\s\S]*(?<![\w:])" & Regex.Escape(attr.Value.Split("=")(0)) & "=)", "")
             Next
             If originTag <> tagValue Then
                 ' String.Replace rewrites every identical copy of the tag, and each copy would get
@@ -227,7 +227,7 @@ Public Module DocumentExtensions
                                                                                                 End Try
                                                                                                 Return System.ComponentModel.TypeDescriptor.GetConverter(GetType(T)).ConvertFromInvariantString(_str)
                                                                                             Catch ex2 As Exception
-                                                                                                Return _defReturn
+                                                                                                Return CType(CObj(_defReturn), T)
                                                                                             End Try
                                                                                         Else
                                                                                             Return If(_defReturn Is Nothing, String.Empty, _defReturn)

@@ -133,7 +133,7 @@ Public Module SQLCommandExtensions
             Dim parName As String = CType(par, Match).Value.Remove(0, 1)
             ' Names are matched case-sensitively against property names. Properties starting with
             ' WELLATRA_ are never bound.
-            If availablefileds.Contains(parName) Then
+            If availablefileds.Contains(parName) AndAlso Not items.Parameters.Contains(par.Value) Then
                 Dim value = t.GetProperty(parName).GetValue(obj, Nothing)
                 ' This must run before the next line. False becomes DBNull and True stays True.
                 If ConvertToDBNull AndAlso TypeOf value Is Boolean Then value = If(value = False, DBNull.Value, True)
@@ -161,9 +161,9 @@ Public Module SQLCommandExtensions
         Dim fieldsText = String.Join(",", availablefields)
         Dim variablesText = String.Join(",", (From f In availablefields Select "@" & f))
 
-        ' The whole text is lowercased. Example: table Users with property Name gives "insert into
-        ' users  (name) values (@name)".
-        Dim command = $"insert into {tableName}  ({fieldsText}) values ({variablesText})".ToLower
+        ' Names keep their case, so each @parameter matches its property. Example: table Users with
+        ' property Name gives "insert into Users  (Name) values (@Name)".
+        Dim command = $"insert into {tableName}  ({fieldsText}) values ({variablesText})"
         Return command
     End Function
     <Extension()>
@@ -176,7 +176,7 @@ Public Module SQLCommandExtensions
         Dim fieldsText = String.Join(",", availablefields)
 
 
-        Dim command = $"update {tableName} Set {fieldsText} where {keyField}=@{keyField}".ToLower
+        Dim command = $"update {tableName} Set {fieldsText} where {keyField}=@{keyField}"
 
         Return command
 
@@ -349,7 +349,7 @@ ByVal ord As Integer) As T
         ' which carry their own null flag.
         If x Is System.DBNull.Value Then Return Nothing
         If CBool(DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull) Then Dim z As T : Return z
-        Return CType(x, T)
+        Return CType(r.GetValue(ord), T)
     End Function
 
     <Extension()> Public Function [Val](Of T As Structure)(ByVal r As Global.System.Data.SqlClient.SqlDataReader,
@@ -358,7 +358,7 @@ ByVal ord As Integer) As T?
         If x Is System.DBNull.Value Then Return Nothing
         ' A SQL null gives a Nullable with no value.
         If CBool(DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull) Then Dim z As T? : Return z
-        Dim VarName = CType(x, T)
+        Dim VarName = CType(r.GetValue(ord), T)
         Dim res As New Nullable(Of T)(VarName)
         Return res
     End Function
@@ -368,7 +368,7 @@ ByVal ord As Integer) As T
         Dim x = r.GetSqlValue(ord)
         If x Is System.DBNull.Value Then Return Nothing
         If CBool(DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull) Then Dim z As T : Return z
-        Dim VarName = CType(x, T)
+        Dim VarName = CType(r.GetValue(ord), T)
         Return VarName
     End Function
 

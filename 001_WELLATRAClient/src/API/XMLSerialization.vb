@@ -30,7 +30,7 @@ Public Class XMLSerialization
 
     Public Shared Function GetXMLNodeValue(Of T)(_node As Xml.XmlNode, _atrName As String, _defReturn As T, Optional _AsText As Boolean = False, Optional ThrowError As String = Nothing) As T
         Dim _value As String = GetXMLNodeValue(_node, _atrName, Nothing, _AsText, ThrowError)
-        If _value Is Nothing Then
+        If _node.SelectSingleNode(xPathExta(_atrName)) Is Nothing Then
             Return _defReturn
         End If
         If ((GetType(T) Is GetType(DateTime)) Or (GetType(T) Is GetType(DateTime?))) Then
@@ -56,7 +56,7 @@ Public Class XMLSerialization
     Public Shared Function GetXMLNodeValue(_node As Xml.XmlNodeList, _atrName As String, Optional _defReturn As String = Nothing, Optional _AsText As Boolean = False, Optional ThrowError As String = Nothing) As String
         For Each iNode As Xml.XmlNode In _node
             Dim iNodeValue As String = GetXMLNodeValue(iNode, _atrName, Nothing, _AsText, ThrowError)
-            If iNodeValue IsNot Nothing Then
+            If iNode.SelectSingleNode(xPathExta(_atrName)) IsNot Nothing Then
                 Return iNodeValue
             End If
         Next

@@ -144,10 +144,10 @@ Namespace Services.ExchangeTypes
                     result.Consignor = Libs.Participator.XMLToObject(CType(fileXML.SelectSingleNodeExtra("ens://ESADout_CUConsignor", ""), XmlElement))
                     result.Finantial = Libs.Participator.XMLToObject(CType(fileXML.SelectSingleNodeExtra("ens://ESADout_CUFinancialAdjustingResponsiblePerson", ""), XmlElement))
                     result.Declarant = Libs.Participator.XMLToObject(CType(fileXML.SelectSingleNodeExtra("ens://ESADout_CUDeclarant", ""), XmlElement))
-                    For Each goodXML As XmlNode In fileXML.SelectNodesExtra("ens://ESADout_CUGoods").AsParallel
+                    For Each goodXML As XmlNode In fileXML.SelectNodesExtra("ens://ESADout_CUGoods").AsParallel.AsOrdered
 
                         Dim goodsPartial As New List(Of GoodItem)
-                        Dim goodQuantity As Integer = 0
+                        Dim goodQuantity As Decimal = 0
 
                         Dim partialCustomsCost As Decimal = 0.00
                         Dim partialInvoiceCost As Decimal = 0.00
@@ -174,7 +174,7 @@ Namespace Services.ExchangeTypes
 
                         ' Picks the goods resolution whose GoodsNumeric equals this item's number.
                         ' When none is found, the status stays "" and the code stays 99.
-                        Dim OGDtovarXML = goodXML.SelectSingleNodeExtra("ens://GTDOutGoodsResolution", String.Format("[//*[local-name()='GoodsNumeric' and text()='{0}' ]]", OGDtovar.Number))
+                        Dim OGDtovarXML = goodXML.SelectSingleNodeExtra("ens://GTDOutGoodsResolution", String.Format("[.//*[local-name()='GoodsNumeric' and text()='{0}' ]]", OGDtovar.Number))
 
                         If OGDtovarXML IsNot Nothing Then
                             OGDtovar.CustomStatusCode = OGDtovarXML.GetXMLNodeValue(Of Integer)("ens:.//DecisionCode", 99, False, Nothing)
@@ -199,7 +199,7 @@ Namespace Services.ExchangeTypes
 
                                 OGDtovar.Goods.Add(good)
                                 goodsPartial.Add(good)
-                                goodQuantity = CInt(CDec(goodQuantity) + good.Quantity)
+                                goodQuantity += good.Quantity
                             Next
                         Next
 
