@@ -77,7 +77,7 @@ Public Class CalculatorService
                     Else
                         clientInfo.DatabaseID = m_Db.Id.ToString
                     End If
-                    clientInfo.Application = Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
+                    clientInfo.Application = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
 
                     Dim ClientData As New wellaTraWebService.AutomationsMakeServicesOnDeclarationRiseClientData
                     If parsedString.Count > 1 Then
@@ -121,7 +121,7 @@ Public Class CalculatorService
                     Dim clientInfo As New wellaTraWebService.ClientInfoItem
                     clientInfo.Id = SL.SharedObject.AppConfig.License.PCGuid
                     clientInfo.DatabaseID = m_Db.Id.ToString
-                    clientInfo.Application = Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
+                    clientInfo.Application = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
                     Dim plmsg As New Services.ExchangeTypes.ExchangeMessages.OneS.DTListRequest
                     plmsg.msgType = "DTRequest"
                     plmsg.Start = DateTime.Parse(CStr(GetParam(parsedString, 2, Now)))

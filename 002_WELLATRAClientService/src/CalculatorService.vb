@@ -88,7 +88,7 @@ Public Class CalculatorService
 
                 Using client = apiiBOWebService.getConnection(Nothing)
                     Dim ClientInfoItem = New ClientInfoItem With {.Id = SharedObject.AppConfig.License.PCGuid}
-                    ClientInfoItem.DatabaseID = CStr([GetParam](cs, 3, OneSDatabaseConfig.Id.ToString()))
+                    ClientInfoItem.DatabaseID = OneSDatabaseConfig.Id.ToString()
                     ClientInfoItem.Application = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
 
                     Dim rec As New Services.ExchangeTypes.ExchangeMessages.OneS.DTListRequest

@@ -65,6 +65,13 @@ Public Class OneSTests
     End Sub
 
     <Fact>
+    Public Sub GetDTSendsThePeriodForTheConfiguredDatabase()
+        Dim answer = Call1C("GetDT", "K1#%x#%2026-12-01#%2026-12-15")
+        Assert.Equal(SharedObject.AppConfig.OneSDataBases.Single().Id.ToString(), answer.Element("client").Element("DatabaseID").Value)
+        Assert.StartsWith("2026-12-15", answer.Element("request").Element("End").Value)
+    End Sub
+
+    <Fact>
     Public Sub SenBillInfoAnswersFromWhatOneSSent()
         Dim answer = Call1C("DoFunction", "SenBillInfo%!%K1#%7701234567#%#%ID-5#%B-17#%2026-12-01#%DOC-9")
         Assert.Equal("SenBillInfo", answer.Element("msgType").Value)
