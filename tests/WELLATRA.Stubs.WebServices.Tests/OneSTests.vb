@@ -1,4 +1,5 @@
 Imports System.Security.Cryptography
+Imports Newtonsoft.Json.Linq
 Imports WELLATRA.Client.SL
 Imports WELLATRA.Client.SL.CryptoLibrary
 Imports WELLATRA.Client.SL.Data.Config
@@ -77,5 +78,34 @@ Public Class OneSTests
         Assert.Equal("SenBillInfo", answer.Element("msgType").Value)
         Assert.Equal("B-17", answer.Element("request").Element("BillNumber").Value)
         Assert.Contains("B-17", Recorded())
+    End Sub
+
+    ''' <summary>
+    ''' Runs a 1C call of the GUI's CalculatorService against the web stand-in and returns what it sent, read
+    ''' with the GUI's own key: the client info and the plugin's request data.
+    ''' </summary>
+    Private Function SentByOneSCall(oneSCall As Action) As (Client As JObject, Request As JObject)
+        Try
+            oneSCall()
+        Catch ex As Exception When TypeOf ex Is FileNotFoundException OrElse TypeOf ex Is TypeLoadException
+            ' The stand-in does not hold the GUI's key and refuses the call; the GUI's error trace then needs WPF.
+        End Try
+        Dim record = JObject.Parse(Recorded())
+        Dim decode = Function(field As String)
+                         Dim text = CStr(record(field))
+                         Return JObject.Parse(New Global.WELLATRA.Client.CryptoLibrary.SimplyCryptAES().Decrypt(text.Remove(text.Length - 4), Global.WELLATRA.Client.CryptoLibrary.SimplyCryptAES.GetTimeStamp() & text.Substring(text.Length - 4) & "<KEY_SUFFIX_PLACEHOLDER>"))
+                     End Function
+        Return (decode("_mt"), JObject.Parse(CStr(decode("_message")("data"))))
+    End Function
+
+    <Fact>
+    Public Sub GuiOneSRequestsSendThePeriodAndTheDatabaseId()
+        Dim calc As New Global.WELLATRA.Client.CalculatorService
+        Dim bills = SentByOneSCall(Sub() calc.GetBills("K1#%7701234567#%7#%2024-01-05#%2024-01-20"))
+        Assert.Equal(New Date(2024, 1, 5), CDate(bills.Request("LastReciveDate")))
+        Assert.Equal(New Date(2024, 1, 20), CDate(bills.Request("ReciveToDate")))
+        Dim dt = SentByOneSCall(Sub() calc.GetDT("K1#%x#%2024-01-01#%2024-01-31"))
+        Assert.Equal(SharedObject.AppConfig.OneSDataBases(0).Id.ToString, CStr(dt.Client("DatabaseID")))
+        Assert.Equal(New Date(2024, 1, 31), CDate(dt.Request("End")))
     End Sub
 End Class
