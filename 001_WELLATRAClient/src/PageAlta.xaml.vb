@@ -165,9 +165,12 @@ Public Class PageAlta : Inherits xPage : Implements IxPage
     Private Sub btnSVCBeforUpdate_Click(sender As Object, e As Windows.RoutedEventArgs) Handles btnSVCBeforUpdate.Click
 
         If (New DialogWindow).ShowAsk("ВНИМАНИЕ: Производить данную операцию нужно  только если, стандартное обновление выдало ошибку. Служба будет остановлена, а из базы будут удалены системные поля. Во избежании потери данных, прежде чем продолжить, закройте все рабочие версии программы. Далее нажмите продолжить. Произведите обновление базы дынных Альты. Запсутите службу. И только после этого продолжайте работу в Альте. Продолжить операцию?", "Обновление Альты", DialogWindow.type.Normal) = System.Windows.Forms.DialogResult.Yes Then
-            ' The stop runs and finishes first. If the service still runs afterwards (the stop
-            ' error is already shown), the database step below is skipped.
-            btnSVCStop_Click(sender, e)
+            ' The buttons are refreshed first, and the stop runs only when they show an installed
+            ' service that is not stopped, as reading a missing service's Status throws. If the
+            ' service still runs afterwards (the stop error is already shown), the database step
+            ' below is skipped.
+            RefreshServiceInfo()
+            If Me.btnSVCStop.IsEnabled Then btnSVCStop_Click(sender, e)
             If Me.btnSVCStop.IsEnabled Then Exit Sub
 
             Service.WELLATRAClientService.BeforAltaApdate()
