@@ -13,12 +13,12 @@ Public Module TypeExtensions
     <Extension()>
     Function GetDerivedTypes(baseType As Type) As List(Of Type)
         ' Only types in the assembly that contains this module are searched.
-        Dim tt() As Type = System.Reflection.Assembly.GetExecutingAssembly.GetTypes
-        Dim rt As New List(Of Type)
-        For Each t In tt
-            If IsSubclassOf(t, baseType) Then rt.Add(t)
+        Dim types() As Type = System.Reflection.Assembly.GetExecutingAssembly.GetTypes
+        Dim derivedTypes As New List(Of Type)
+        For Each t In types
+            If IsSubclassOf(t, baseType) Then derivedTypes.Add(t)
         Next
-        Return rt
+        Return derivedTypes
     End Function
 
     <Extension()>
@@ -130,7 +130,7 @@ Public Module SQLCommandExtensions
         Dim availablefileds = (From f In props Where Not f.Name.StartsWith("WELLATRA_") Select f.Name)
 
         For Each par As Match In SQLParamnames.Matches(items.CommandText)
-            Dim parName As String = CType(par, Match).Value.Remove(0, 1)
+            Dim parName As String = par.Value.Remove(0, 1)
             ' Names are matched case-sensitively against property names. Properties starting with
             ' WELLATRA_ are never bound.
             If availablefileds.Contains(parName) AndAlso Not items.Parameters.Contains(par.Value) Then
@@ -163,8 +163,7 @@ Public Module SQLCommandExtensions
 
         ' Names keep their case, so each @parameter matches its property. Example: table Users with
         ' property Name gives "insert into Users  (Name) values (@Name)".
-        Dim command = $"insert into {tableName}  ({fieldsText}) values ({variablesText})"
-        Return command
+        Return $"insert into {tableName}  ({fieldsText}) values ({variablesText})"
     End Function
     <Extension()>
     Function UniversalUpdateCommand(ByRef items As SqlClient.SqlCommand, obj As Object, tableName As String, keyField As String) As String
@@ -176,17 +175,14 @@ Public Module SQLCommandExtensions
         Dim fieldsText = String.Join(",", availablefields)
 
 
-        Dim command = $"update {tableName} Set {fieldsText} where {keyField}=@{keyField}"
-
-        Return command
+        Return $"update {tableName} Set {fieldsText} where {keyField}=@{keyField}"
 
 
     End Function
     <Extension()>
     Function UniversalDeleteCommand(ByRef items As SqlClient.SqlCommand, obj As Object, tableName As String, wherecond As String) As String
         ' wherecond is inserted as given and then lowercased, string literals in it included.
-        Dim command = $"delete from {tableName} where {wherecond}".ToLower
-        Return command
+        Return $"delete from {tableName} where {wherecond}".ToLower
 
     End Function
 End Module
@@ -348,7 +344,7 @@ ByVal ord As Integer) As T
         ' The DBNull check runs first. Other values come from GetSqlValue as SqlTypes values,
         ' which carry their own null flag.
         If x Is System.DBNull.Value Then Return Nothing
-        If CBool(DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull) Then Dim z As T : Return z
+        If DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull Then Dim z As T : Return z
         Return CType(r.GetValue(ord), T)
     End Function
 
@@ -357,19 +353,16 @@ ByVal ord As Integer) As T?
         Dim x = r.GetSqlValue(ord)
         If x Is System.DBNull.Value Then Return Nothing
         ' A SQL null gives a Nullable with no value.
-        If CBool(DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull) Then Dim z As T? : Return z
-        Dim VarName = CType(r.GetValue(ord), T)
-        Dim res As New Nullable(Of T)(VarName)
-        Return res
+        If DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull Then Dim z As T? : Return z
+        Return New Nullable(Of T)(CType(r.GetValue(ord), T))
     End Function
 
     <Extension()> Public Function [Ref](Of T As Class)(ByVal r As Global.System.Data.SqlClient.SqlDataReader,
 ByVal ord As Integer) As T
         Dim x = r.GetSqlValue(ord)
         If x Is System.DBNull.Value Then Return Nothing
-        If CBool(DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull) Then Dim z As T : Return z
-        Dim VarName = CType(r.GetValue(ord), T)
-        Return VarName
+        If DirectCast(x, Global.System.Data.SqlTypes.INullable).IsNull Then Dim z As T : Return z
+        Return CType(r.GetValue(ord), T)
     End Function
 
 End Module
