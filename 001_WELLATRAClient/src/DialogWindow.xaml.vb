@@ -28,8 +28,7 @@ Public Class DialogWindow
     ''' A closed WPF window cannot be shown again, so each message needs a new instance.
     ''' </summary>
     Public Shared Function Dialog() As DialogWindow
-        Dim _dw As New DialogWindow()
-        Return _dw
+        Return New DialogWindow()
     End Function
     Public Function ShowAsk(_text As String, Optional _title As String = "Внимание", Optional _type As type = type.Normal) As DialogResult
         ' The No button starts collapsed, and only ShowAsk offers a choice.

@@ -8,9 +8,7 @@ Public Module DocumentExtensions
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ToDictionary(_value As System.Data.DataRow) As Dictionary(Of String, Object)
         ' Keys are column names; database nulls stay as DBNull.Value.
-        Dim _ret = _value.Table.Columns.Cast(Of DataColumn).ToDictionary(Of String, Object)(Function(m) m.ColumnName, Function(m) _value.Item(m.ColumnName))
-
-        Return _ret
+        Return _value.Table.Columns.Cast(Of DataColumn).ToDictionary(Of String, Object)(Function(m) m.ColumnName, Function(m) _value.Item(m.ColumnName))
     End Function
 
 
@@ -209,7 +207,7 @@ Public Module DocumentExtensions
     <System.Runtime.CompilerServices.Extension()> _
     Public Function GetXMLNodeValues(Of T)(_node As Xml.XmlNode, _atrName As String, Optional _defReturn As String = Nothing, Optional _AsText As Boolean = False, Optional ThrowError As String = Nothing) As List(Of T)
         XMLSerialization.xPathExta(_atrName)
-        Dim _list = (From _elem In _node.SelectNodes(_atrName) Select _elem).Select(Function(m)
+        Return (From _elem In _node.SelectNodes(_atrName) Select _elem).Select(Function(m)
                                                                                         If m IsNot Nothing Then
                                                                                             Dim _str As String = ""
                                                                                             If _AsText Then
@@ -233,8 +231,6 @@ Public Module DocumentExtensions
                                                                                             Return If(_defReturn Is Nothing, String.Empty, _defReturn)
                                                                                         End If
                                                                                     End Function).ToList.Cast(Of T).ToList
-
-        Return _list
     End Function
 
 
