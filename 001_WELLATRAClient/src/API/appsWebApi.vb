@@ -127,7 +127,7 @@ Public Class appsWebApi
     End Function
     Private Shared Sub FlushDNS()
         System.Net.ServicePointManager.DnsRefreshTimeout = 0
-        Dim test = System.Net.Dns.GetHostEntry("apps.service-host.example")
+        System.Net.Dns.GetHostEntry("apps.service-host.example")
         Dim _p = New Process()
         Dim psi As New ProcessStartInfo()
         psi.WindowStyle = ProcessWindowStyle.Hidden
