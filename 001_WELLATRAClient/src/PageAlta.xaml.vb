@@ -40,8 +40,8 @@ Public Class PageAlta : Inherits xPage : Implements IxPage
             ' Existence is checked through GetServices first, because reading Status on a service that
             ' isn't installed throws InvalidOperationException.
             Dim services = ServiceController.GetServices()
-            Dim expectedDevice = services.Where(Function(_s) _s.ServiceName = cs.ServiceName).Take(1).FirstOrDefault()
-            Dim isService As Boolean = Not expectedDevice Is Nothing
+            Dim installedService = services.Where(Function(_s) _s.ServiceName = cs.ServiceName).Take(1).FirstOrDefault()
+            Dim isService As Boolean = Not installedService Is Nothing
             Array.ForEach(services, Sub(_s) _s.Dispose())
 
             ' All four buttons are disabled first, so only the actions valid for the current state end

@@ -79,28 +79,28 @@ Public Class XMLSerialization
         Dim _pNodeText As String = ""
         Dim _pNodeToAppend As New ArrayList
         For i As Integer = 0 To matches.Count - 1
-            Dim _nn As String = matches(i).Value
-            _nn = _nn.Replace("/", "")
-            _nn = _nn.Replace(" ", "")
-            If _nn.Split(":").Count > 1 Then
-                Dim tt() As String = _nn.Split(":")
-                Dim ns As String = tt(0)
-                _nn = tt(1)
+            Dim _nodeName As String = matches(i).Value
+            _nodeName = _nodeName.Replace("/", "")
+            _nodeName = _nodeName.Replace(" ", "")
+            If _nodeName.Split(":").Count > 1 Then
+                Dim _parts() As String = _nodeName.Split(":")
+                Dim ns As String = _parts(0)
+                _nodeName = _parts(1)
             End If
 
-            Dim filterCollection = System.Text.RegularExpressions.Regex.Matches(_nn, "@[\w\d]+=[\w\d""']+\,{0,1}")
+            Dim filterCollection = System.Text.RegularExpressions.Regex.Matches(_nodeName, "@[\w\d]+=[\w\d""']+\,{0,1}")
             For Each iItem As Match In filterCollection
-                _nn = _nn.Replace(iItem.Value, "")
+                _nodeName = _nodeName.Replace(iItem.Value, "")
             Next
 
-            _pNodeText += IIf(matches(i).Value.StartsWith("/"), "/", "") + "*[local-name()='" + _nn + "']"
+            _pNodeText += IIf(matches(i).Value.StartsWith("/"), "/", "") + "*[local-name()='" + _nodeName + "']"
 
-            Dim __test As Xml.XmlNode = _node.SelectSingleNode(_pNodeText)
+            Dim _existingNode As Xml.XmlNode = _node.SelectSingleNode(_pNodeText)
 
-            If __test Is Nothing Then
+            If _existingNode Is Nothing Then
                 _pNodeToAppend.Add(matches(i).Value)
             Else
-                _pNode = __test
+                _pNode = _existingNode
             End If
         Next
         For Each inode As String In _pNodeToAppend
@@ -108,9 +108,9 @@ Public Class XMLSerialization
             inode = inode.Replace("/", "")
             inode = inode.Replace(" ", "")
             If inode.Split(":").Count > 1 Then
-                Dim tt() As String = inode.Split(":")
-                ns = tt(0)
-                inode = tt(1)
+                Dim _parts() As String = inode.Split(":")
+                ns = _parts(0)
+                inode = _parts(1)
             End If
 
             Dim xmlNodeAttributes As String = ""
@@ -193,8 +193,8 @@ Public Class XMLSerialization
     End Function
 
     Private Shared Function xPathExtraPreMatch(ByVal m As Match) As String
-        Dim ss() As String = m.Value.Split(":")
-        Return "*[local-name()='" + ss.Last() + "']"
+        Dim parts() As String = m.Value.Split(":")
+        Return "*[local-name()='" + parts.Last() + "']"
     End Function
 
 End Class
