@@ -70,8 +70,8 @@ Public Module DocumentExtensions
         ' code. For example, "USD" gives "$", so 1234.5 becomes "1,234.50 $" under a culture that
         ' groups with commas.
         Dim _reg = From _i In _cultures Select r = New RegionInfo(_i.Name) Where r.ISOCurrencySymbol = memberName Take 1
-        Dim _normeric = (From d In _reg Select d).FirstOrDefault
-        If (_normeric IsNot Nothing) Then Return String.Format("{1:N} {0}", _normeric.CurrencySymbol, _value)
+        Dim _region = (From d In _reg Select d).FirstOrDefault
+        If (_region IsNot Nothing) Then Return String.Format("{1:N} {0}", _region.CurrencySymbol, _value)
 
         ' For an unknown code, the trimmed code itself is shown after the amount.
         Return String.Format("{1:N} {0}", memberName, _value)
