@@ -241,7 +241,7 @@ Public Class CalculatorService
                         Case "dtsync"
                             Return DTSync(pars, ClientInfoItem)
                         Case "dtcreatescript"
-                            Return DTСreateScript(pars, ClientInfoItem)
+                            Return DTCreateScript(pars, ClientInfoItem)
                     End Select
                 End If
             End If
@@ -340,7 +340,7 @@ Public Class CalculatorService
         Return "<data><responce>" & responce & "</responce></data>"
     End Function
 
-    Private Function DTСreateScript(ByVal params() As String, ClientInfoItem As ClientInfoItem) As String
+    Private Function DTCreateScript(ByVal params() As String, ClientInfoItem As ClientInfoItem) As String
         Using client = apiiBOWebService.getConnection(Nothing)
             Dim rec As New Services.ExchangeTypes.ExchangeMessages.OneS.DTCreateScript
             rec.msgType = "dtcreatescript"
