@@ -117,12 +117,12 @@ Public Class WELLATRAClientService
 
                 ' Update check at most every 5 minutes, and on the first pass.
                 If _lastTime.AddMinutes(5) < DateAndTime.Now Or _lastTime = DateTime.MinValue Then
-                    Dim NNU = SL.API.AutoUpdate.Check("YOUR_UPDATE_APP_KEY", SL.SharedObject.AppConfig.BetaProject)
-                    If NNU.IsNeedToUpdate Then
+                    Dim updateCheck = SL.API.AutoUpdate.Check("YOUR_UPDATE_APP_KEY", SL.SharedObject.AppConfig.BetaProject)
+                    If updateCheck.IsNeedToUpdate Then
                         API.NPI.PushMsg("Производится обновление службы", "wellaTra Клиент", SL.NamedPipe.Message.Types.Msg)
-                        Dim z As New SL.API.AutoUpdate With {.Updinfo = NNU.UpdateInfo, .ApplicationName = Me.ServiceName}
-                        AddHandler z.RestartRequest, Sub(_s) API.NPI.PushMsg("restart", "wellaTra Клиент", SL.NamedPipe.Message.Types.Fileload)
-                        z.Start()
+                        Dim updater As New SL.API.AutoUpdate With {.Updinfo = updateCheck.UpdateInfo, .ApplicationName = Me.ServiceName}
+                        AddHandler updater.RestartRequest, Sub(_s) API.NPI.PushMsg("restart", "wellaTra Клиент", SL.NamedPipe.Message.Types.Fileload)
+                        updater.Start()
 
                         ' Ends this worker, so no later passes run after an update starts.
                         Exit Sub
