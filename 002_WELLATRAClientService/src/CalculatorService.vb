@@ -313,15 +313,10 @@ Public Class CalculatorService
             ' Date.Parse reads it back the same way.
             rec.Start = Date.Parse(CStr([GetParam](params, 3, Now)))
             rec.End = Date.Parse(CStr([GetParam](params, 4, Now)))
-            ' SetOneSBaseParams takes its argument ByRef as the base type, so the request goes
-            ' through a base-typed variable and is assigned back. Both variables name the same
-            ' object.
-            Dim tmp As Services.ExchangeTypes.ExchangeMessages.OneS.OneSMessageBase = rec
             ' The second field is split on "|". Index 1 is the configuration, 2 the
             ' configuration version and 3 the module version, and index 0 is not read. For
             ' example, "x|Cfg|1.0|2.3" sets Cfg, 1.0 and 2.3.
-            SetOneSBaseParams(tmp, [GetParam](params, 1, "").Split("|"))
-            rec = tmp
+            SetOneSBaseParams(rec, [GetParam](params, 1, "").Split("|"))
 
             Dim data = New PluginRequestsItem
             data.data = Newtonsoft.Json.JsonConvert.SerializeObject(rec)
@@ -344,9 +339,7 @@ Public Class CalculatorService
         Using client = apiiBOWebService.getConnection(Nothing)
             Dim rec As New Services.ExchangeTypes.ExchangeMessages.OneS.DTCreateScript
             rec.msgType = "dtcreatescript"
-            Dim tmp As Services.ExchangeTypes.ExchangeMessages.OneS.OneSMessageBase = rec
-            SetOneSBaseParams(tmp, [GetParam](params, 1, "").Split("|"))
-            rec = tmp
+            SetOneSBaseParams(rec, [GetParam](params, 1, "").Split("|"))
             Dim data = New PluginRequestsItem
             data.data = Newtonsoft.Json.JsonConvert.SerializeObject(rec)
             data.pluginID = "1002"
