@@ -75,7 +75,6 @@ Public Class CalculatorService
             If cs.Count > 0 Then
                 Dim OneSDatabaseConfig As OneSDatabaseConfig = SharedObject.AppConfig.OneSDataBases _
                     .Where(Function(_e) _e.SecretKey = cs(0)) _
-                    .Select(Function(_e) _e) _
                     .FirstOrDefault()
                 If OneSDatabaseConfig Is Nothing Then
                     Dim result As New XElement("data")
@@ -133,7 +132,6 @@ Public Class CalculatorService
                 ' An unknown key returns code 01 before any connection is opened.
                 Dim OneSDatabaseConfig As OneSDatabaseConfig = SharedObject.AppConfig.OneSDataBases _
                     .Where(Function(_e) _e.SecretKey = cs(0)) _
-                    .Select(Function(_e) _e) _
                     .FirstOrDefault()
                 If OneSDatabaseConfig Is Nothing Then
                     Dim result As New XElement("data")
@@ -215,7 +213,6 @@ Public Class CalculatorService
                 If pars.Count > 0 Then
                     Dim OneSDatabaseConfig As OneSDatabaseConfig = SharedObject.AppConfig.OneSDataBases _
                        .Where(Function(_e) _e.SecretKey = pars(0)) _
-                       .Select(Function(_e) _e) _
                        .FirstOrDefault()
                     If OneSDatabaseConfig Is Nothing Then
                         Dim result As New XElement("data")
