@@ -16,8 +16,6 @@ Partial Public Class AltaSQLConnection
 
     Public Shared Sub tryToConnect(_dbConfig As AltaCommoneDatabaseConfig)
         If Not LibSecurity.IS Then Exit Sub
-        Dim _ConnectionStr As String = _dbConfig.ConServer
-        Dim _SQL As String = SQLRequest.Q_TestConnection
         Using _ss As New SqlConnection(_dbConfig.ConServer)
             _ss.Open()
         End Using
@@ -88,8 +86,6 @@ Partial Public Class AltaSQLConnection
 
     Public Shared Sub ReCreateLoadMarker(_dbConfig As AltaDatabaseConfig, Optional ByRef _traceInfo As String = "")
         If Not LibSecurity.IS Then Exit Sub
-        Dim _ConnectionStr As String = _dbConfig.ConServer
-        Dim _CreateMarkerSQL As String = My.Resources.sqlRequests.Create_RecordModify
         Using _ss As New SqlConnection(_dbConfig.ConServer)
             _ss.Open()
             Dim _CreateMarker = New SqlCommand("", _ss)
@@ -123,7 +119,6 @@ Partial Public Class AltaSQLConnection
             _items = New List(Of EdDocsXMLResponce)
             If String.IsNullOrEmpty(_MT) Or String.IsNullOrEmpty(_IODT) Then Return _items
             'Получаем документы
-            Dim _ConnectionStr As String = _dbConfig.ConServer
             Dim _SQL As String = SQLRequest.Q_GetMsgsSmpl.Replace("[#EDBlobDB#]", _AltaEDBlobID)     'Собираем выборку из формируемой таблицы
 
             Using _Server = New SqlConnection(_dbConfig.ConServer)
@@ -178,7 +173,6 @@ Partial Public Class AltaSQLConnection
         _traceInfo &= vbCrLf & "Структура в поряке"
         If String.IsNullOrEmpty(_MT) Or String.IsNullOrEmpty(_IODT) Then Exit Sub
         'Получаем документы
-        Dim _ConnectionStr As String = _dbConfig.ConServer
         Dim _SQL As String = SQLRequest.Q_GetEdMsgs.Replace("[#EDBlobDB#]", _AltaEDBlobID)     'Собираем выборку из формируемой таблицы
 
         Using _Server = New SqlConnection(_dbConfig.ConServer)
@@ -210,7 +204,6 @@ Partial Public Class AltaSQLConnection
         Dim _items = New List(Of EdDocsXMLResponce)
         If String.IsNullOrEmpty(docguid) Then Return _items
 
-        Dim _ConnectionStr As String = _dbConfig.ConServer
         Dim _SQL As String = SQLRequest.Q_GetMsgsSmplByDocid.Replace("[#EDBlobDB#]", _AltaEDBlobID)
         Using _Server = New SqlConnection(_dbConfig.ConServer)
             Using _Server2 = New SqlConnection(_dbConfig.ConServer)
@@ -266,7 +259,6 @@ Partial Public Class AltaSQLConnection
         Dim _items As New List(Of XmlDocument)
         If String.IsNullOrEmpty(docguid) Then Return _items
 
-        Dim _ConnectionStr As String = _dbConfig.ConServer
         Dim _SQL As String = SQLRequest.Q_GetMsgsByDocidSimple.Replace("[#EDBlobDB#]", _AltaEDBlobID)
         Using _Server = New SqlConnection(_dbConfig.ConServer)
             Dim _EDDocsCommand = New SqlCommand(_SQL, _Server)
@@ -277,10 +269,8 @@ Partial Public Class AltaSQLConnection
 
             _Server.Open()
             Dim _EDDocReader = _EDDocsCommand.ExecuteReader
-            Dim _resItem As XmlDocument
             While _EDDocReader.Read
-                _resItem = GetXMLDocument(_EDDocReader)
-                _items.Add(_resItem)
+                _items.Add(GetXMLDocument(_EDDocReader))
             End While
             _EDDocReader.Close()
         End Using
@@ -310,7 +300,6 @@ Partial Public Class AltaSQLConnection
         If Not LibSecurity.IS Then Throw New Exception("Ошибка компиляции")
 
         Dim _items As New List(Of String)
-        Dim _ConnectionStr As String = _dbConfig.ConServer
         Dim _SQL As String = SQLRequest.Q_GetClientInfo
         Using _Server = New SqlConnection(_dbConfig.ConServer)
             Dim _EDDocsCommand = New SqlCommand(_SQL, _Server)
@@ -329,7 +318,6 @@ Partial Public Class AltaSQLConnection
         If Not LibSecurity.IS Then Throw New Exception("Ошибка компиляции")
 
         Dim _result As String = ""
-        Dim _ConnectionStr As String = _dbConfig.ConServer
         Dim _SQL As String = _request
         Using _Server = New SqlConnection(_dbConfig.ConServer)
             Dim _EDDocsCommand = New SqlCommand(_SQL, _Server)
@@ -350,7 +338,6 @@ Partial Public Class AltaSQLConnection
 
         Dim retID = ""
         Try
-            Dim _ConnectionStr As String = _dbConfig.ConServer
             Dim _SQL As String = SQLRequest.Q_GetALTADBID.Replace("@dtbase", _dbConfig.ConDBName)
             Using _Server = New SqlConnection(_dbConfig.ConServer)
                 Dim _EDDocsCommand = New SqlCommand(_SQL, _Server)
