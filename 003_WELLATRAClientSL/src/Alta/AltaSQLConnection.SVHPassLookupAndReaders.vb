@@ -134,7 +134,7 @@ Partial Public Class AltaSQLConnection
             End Try
             ' This branch returns the item whether or not a row was found.
             _traceInfo &= vbNewLine & "Пропуск добавлен по накладной"
-            newPass.PassID_Prefix = "П"
+            newPass.PassID_Prefix = NonePassPrefix
             ' PassID is the first six characters of cid, or all of cid when it is shorter.
             newPass.PassID = Left(cid, 6)
             _traceInfo &= vbNewLine & JsonConvert.SerializeObject(newPass)

@@ -306,7 +306,7 @@ Namespace Alta
         ''' pass or consignment find them.
         ''' </summary>
         Private Shared Function FindPassID(passid As String, cid As String) As String
-            Return If(Not String.IsNullOrWhiteSpace(passid), passid, If(Not String.IsNullOrWhiteSpace(cid), "П" & Left(cid, Math.Min(6, cid.Length)), Nothing))
+            Return If(Not String.IsNullOrWhiteSpace(passid), passid, If(Not String.IsNullOrWhiteSpace(cid), NonePassPrefix & Left(cid, Math.Min(6, cid.Length)), Nothing))
         End Function
 
 
