@@ -91,7 +91,7 @@ Partial Public Class AltaSQLConnection
                         ' with 00:00 when it is null; any other shape makes ParseExact throw and
                         ' stops the whole method.
                         new_subRows_detail.Date = DateTime.ParseExact(CStr(rowON("date")).Split("T"c)(0) & "T" & GetValueOrDefault(Of String)(rowON("uved_time"), "00:00"), "dd.MM.yyyyTHH:mm", CultureInfo.InvariantCulture)
-                        new_subRows_detail.INN = CStr(GetValueOrDefault(Of String)(rowON("inn"), ""))
+                        new_subRows_detail.INN = GetValueOrDefault(Of String)(rowON("inn"), "")
                         new_subRows_detail.ConsignmentID = GetValueOrDefault(Of String)(rowON("ids"), "")
                         new_subRows_detail.ConsignmentPrintID = GetValueOrDefault(Of String)(rowON("sub_id"), "")
                         new_subRows_detail.ConsignmentDate = GetValueOrDefault(Of DateTime)(rowON("sub_date"), DateTime.MinValue)
@@ -172,7 +172,7 @@ Partial Public Class AltaSQLConnection
             ' This query's date must read yyyy-MM-dd before the "T", unlike the dd.MM.yyyy form in
             ' SVHFindDispetcherData.
             new_subRows_detail.Date = DateTime.ParseExact(GetValueFromDB(Of String)(rowON, "date").Split("T"c)(0) & "T" & GetValueOrDefault(Of String)(rowON("uved_time"), "00:00"), "yyyy-MM-ddTHH:mm", CultureInfo.InvariantCulture)
-            new_subRows_detail.INN = CStr(GetValueOrDefault(Of String)(rowON("inn"), ""))
+            new_subRows_detail.INN = GetValueOrDefault(Of String)(rowON("inn"), "")
             new_subRows_detail.ConsignmentID = GetValueOrDefault(Of String)(rowON("ids"), "")
             new_subRows_detail.ConsignmentPrintID = GetValueOrDefault(Of String)(rowON("sub_id"), "")
             new_subRows_detail.ConsignmentDate = GetValueOrDefault(Of DateTime)(rowON("sub_date"), DateTime.MinValue)

@@ -152,8 +152,7 @@ Namespace Alta
                                               ByRef connection As SqlClient.SqlConnection,
                                               ByRef _dbConfig As AltaSVHDatabaseConfig,
                                               ByRef _traceInfo As String)
-            Dim Q_AltaSVHGetEnteringInfo As String = SQLRequest.Q_AltaSVHGetEnteringInfo
-            Dim cmdGetEnteringInfo As New SqlClient.SqlCommand(Q_AltaSVHGetEnteringInfo, connection)
+            Dim cmdGetEnteringInfo As New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHGetEnteringInfo, connection)
             cmdGetEnteringInfo.Parameters.AddWithValue("@pd", _dbConfig.LastCheckDate)
             cmdGetEnteringInfo.Parameters.AddWithValue("@lcd", _dbConfig.LastCheckDateTo)
             cmdGetEnteringInfo.CommandTimeout = 120
@@ -234,8 +233,7 @@ Namespace Alta
                                               ByRef connection As SqlClient.SqlConnection,
                                               ByRef _dbConfig As AltaSVHDatabaseConfig,
                                               ByRef _traceInfo As String)
-            Dim Q_AltaSVHGetEnteringInfo As String = SQLRequest.Q_AltaSVHGetEnteringInfo
-            Dim cmdGetEnteringInfo As New SqlClient.SqlCommand(Q_AltaSVHGetEnteringInfo, connection)
+            Dim cmdGetEnteringInfo As New SqlClient.SqlCommand(SQLRequest.Q_AltaSVHGetEnteringInfo, connection)
             cmdGetEnteringInfo.Parameters.AddWithValue("@pd", _dbConfig.LastCheckDate)
             cmdGetEnteringInfo.Parameters.AddWithValue("@lcd", _dbConfig.LastCheckDateTo)
             cmdGetEnteringInfo.CommandTimeout = 120

@@ -195,7 +195,6 @@ Namespace Alta
         ''' </summary>
         Private Shared Function SVHContactIDByINN(_dbConfig As AltaCommoneDatabaseConfig, inn As String, Optional ByRef _traceInfo As String = "") As Integer
             Dim _testInfo As String = ""
-            Dim returnVal As Object = Nothing
 
             ' A null or empty INN never reaches the database.
             If String.IsNullOrEmpty(inn) Then Return 0
@@ -227,7 +226,6 @@ Namespace Alta
 
         Private Shared Function SVHContactNameByid(_dbConfig As AltaCommoneDatabaseConfig, id As String, Optional ByRef _traceInfo As String = "") As String
             Dim _testInfo As String = ""
-            Dim returnVal As Object = Nothing
 
             Try
                 _testInfo.AddTextLineWithTime("Структура в поряке")
