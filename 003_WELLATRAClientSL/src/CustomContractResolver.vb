@@ -16,11 +16,11 @@ Public Class CustomContractResolver
     End Sub
 
     Protected Overrides Function CreateProperty(member As MemberInfo, memberSerialization As MemberSerialization) As JsonProperty
-        Dim property1 As JsonProperty = MyBase.CreateProperty(member, memberSerialization)
-        Dim old As Predicate(Of Object) = property1.ShouldSerialize
+        Dim propertyContract As JsonProperty = MyBase.CreateProperty(member, memberSerialization)
+        Dim old As Predicate(Of Object) = propertyContract.ShouldSerialize
         ' Any existing ShouldSerialize condition is kept. The property is written only when both
         ' conditions allow it.
-        property1.ShouldSerialize = (Function(obj) _includeProperty.Invoke() AndAlso (old Is Nothing OrElse old(obj)))
-        Return property1
+        propertyContract.ShouldSerialize = (Function(obj) _includeProperty.Invoke() AndAlso (old Is Nothing OrElse old(obj)))
+        Return propertyContract
     End Function
 End Class

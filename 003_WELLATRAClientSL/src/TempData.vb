@@ -85,8 +85,8 @@ Public Class TempData
             ' No inheritance flags, so this rule covers the company folder itself and not its
             ' children.
             Dim fsa As System.Security.AccessControl.FileSystemAccessRule = New System.Security.AccessControl.FileSystemAccessRule(BuiltinUsers, FileSystemRights.Modify, AccessControlType.Allow)
-            Dim Mod1 As Boolean
-            dSecurity.ModifyAccessRule(AccessControlModification.Add, fsa, Mod1)
+            Dim modified As Boolean
+            dSecurity.ModifyAccessRule(AccessControlModification.Add, fsa, modified)
             dinfo.SetAccessControl(dSecurity)
             Catch ex As PlatformNotSupportedException
                 ' No ACLs on this platform (Mono): the folder stays with its default rights.
@@ -104,8 +104,8 @@ Public Class TempData
                 Dim fsa As System.Security.AccessControl.FileSystemAccessRule = New System.Security.AccessControl.FileSystemAccessRule(
             BuiltinUsers, FileSystemRights.Modify,
             InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.InheritOnly, AccessControlType.Allow)
-                Dim Mod1 As Boolean
-                dSecurity.ModifyAccessRule(AccessControlModification.Add, fsa, Mod1)
+                Dim modified As Boolean
+                dSecurity.ModifyAccessRule(AccessControlModification.Add, fsa, modified)
                 dinfoapp.SetAccessControl(dSecurity)
                 Catch ex As PlatformNotSupportedException
                     ' No ACLs on this platform (Mono): the folder stays with its default rights.

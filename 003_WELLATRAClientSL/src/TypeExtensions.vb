@@ -7,13 +7,13 @@ Public Module TypeExtensions
     Public Function GetDerivedTypes(baseType As Type) As List(Of Type)
         ' Scans only the assembly that contains this module, not the caller's assembly.
         Dim _types = System.Reflection.Assembly.GetExecutingAssembly().GetTypes()
-        Dim _lt As New List(Of Type)
+        Dim derivedTypes As New List(Of Type)
         For Each t In _types
             If IsSubclassOf(t, baseType) Then
-                _lt.Add(t)
+                derivedTypes.Add(t)
             End If
         Next
-        Return _lt
+        Return derivedTypes
     End Function
 
     <Extension()>

@@ -70,11 +70,11 @@ Namespace API
             Dim cleanName = tmpAtr.Replace("*[local-name()='", "")
             cleanName = cleanName.Replace("']", "")
             Dim Elements = System.Text.RegularExpressions.Regex.Matches(cleanName, "\/*[:\w\[\]\,\d=@'""]+")
-            Dim tmp As String = ""
+            Dim openingTags As String = ""
 
-            Dim tmpAfter As String = ""
-            Dim tmpParentNode As Xml.XmlNode
-            tmpParentNode = _node
+            Dim closingTags As String = ""
+            Dim parentNode As Xml.XmlNode
+            parentNode = _node
             Dim tmpatrName As String = ""
             Dim NotExArr As New ArrayList
             For i = 0 To Elements.Count - 1
@@ -95,7 +95,7 @@ Namespace API
                 If _node.SelectSingleNode(tmpatrName) Is Nothing Then
                     NotExArr.Add(Elements(i).Value)
                 Else
-                    tmpParentNode = _node.SelectSingleNode(tmpatrName)
+                    parentNode = _node.SelectSingleNode(tmpatrName)
                 End If
 
 
@@ -118,12 +118,12 @@ Namespace API
                 Next
                 current = current.Replace("[", "")
                 current = current.Replace("]", "")
-                tmp += "<" & If(Not String.IsNullOrEmpty(nsp), nsp & ":", "") & current & " " & AttribStr & ">"
-                tmpAfter = "</" & If(Not String.IsNullOrEmpty(nsp), nsp & ":", "") & current & ">" & tmpAfter
+                openingTags += "<" & If(Not String.IsNullOrEmpty(nsp), nsp & ":", "") & current & " " & AttribStr & ">"
+                closingTags = "</" & If(Not String.IsNullOrEmpty(nsp), nsp & ":", "") & current & ">" & closingTags
             Next
 
 
-            tmpParentNode.CreateNavigator().AppendChild(tmp & tmpAfter)
+            parentNode.CreateNavigator().AppendChild(openingTags & closingTags)
             Return GetOrCreateXMLNode(_node, _atrName)
         End Function
 

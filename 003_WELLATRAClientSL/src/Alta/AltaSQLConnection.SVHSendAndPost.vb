@@ -309,9 +309,9 @@ Namespace Alta
                 Dim isNew As Boolean = _pass.id Is Nothing
 
                 If (isNew) Then
-                    Dim h As String = SVHPostPassGetID(_dbConfig, "prop_ent", NameOf(AltaPass.id))
-                    _pass.id = h
-                    traceInfo.AddTextLine(String.Format("Новый пропуск {0}", h))
+                    Dim newId As String = SVHPostPassGetID(_dbConfig, "prop_ent", NameOf(AltaPass.id))
+                    _pass.id = newId
+                    traceInfo.AddTextLine(String.Format("Новый пропуск {0}", newId))
                 End If
 
 

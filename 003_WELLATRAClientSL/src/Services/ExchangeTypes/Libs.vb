@@ -43,29 +43,29 @@ Public Class Libs
         ''' <returns>Экземпляр класса</returns>
         ''' <remarks>09.07.2016</remarks>
         Protected Friend Shared Function XMLToObject(ByRef _xml As XmlElement) As Participator
-            Dim tmp As Participator
-            Dim tmp_xml As XmlElement
+            Dim result As Participator
+            Dim declarantXml As XmlElement
             ' When the flag is "1", the data come from the element at "//ESADout_CUDeclarant"
             ' instead of this one. A missing flag defaults to "0". The found element goes through
             ' the same checks again.
             If _xml.GetXMLNodeValue("ens:./DeclarantEqualFlag", "0", False, Nothing) = "1" Then 'Если Заявитель равен Декларанту
-                tmp_xml = CType(_xml.SelectSingleNodeExtra("ens://ESADout_CUDeclarant", ""), XmlElement)
-                tmp = XMLToObject(tmp_xml)
+                declarantXml = CType(_xml.SelectSingleNodeExtra("ens://ESADout_CUDeclarant", ""), XmlElement)
+                result = XMLToObject(declarantXml)
             ElseIf _xml.GetXMLNodeValue("ens:./EqualIndicator", "0", False, Nothing) = "1" Then
-                tmp_xml = CType(_xml.SelectSingleNodeExtra("ens://ESADout_CUDeclarant", ""), XmlElement)
-                tmp = XMLToObject(tmp_xml)
+                declarantXml = CType(_xml.SelectSingleNodeExtra("ens://ESADout_CUDeclarant", ""), XmlElement)
+                result = XMLToObject(declarantXml)
             Else
                 ' Neither flag is "1", so the fields are read from this element itself.
-                tmp = New Participator
-                tmp.INN = _xml.GetXMLNodeValue("ens:./RFOrganizationFeatures/INN", "", False, Nothing)
-                tmp.KPP = _xml.GetXMLNodeValue("ens:./RFOrganizationFeatures/KPP", "", False, Nothing)
+                result = New Participator
+                result.INN = _xml.GetXMLNodeValue("ens:./RFOrganizationFeatures/INN", "", False, Nothing)
+                result.KPP = _xml.GetXMLNodeValue("ens:./RFOrganizationFeatures/KPP", "", False, Nothing)
                 ' Unlike the other fields, the name is read with the third argument True.
-                tmp.NAME = _xml.GetXMLNodeValue("ens:./OrganizationName", "", True, Nothing)
-                tmp.PostCode = _xml.GetXMLNodeValue("ens:./Address/PostalCode", "", False, Nothing)
-                tmp.CountryCode = _xml.GetXMLNodeValue("ens:./Address/CountryCode", "", False, Nothing)
+                result.NAME = _xml.GetXMLNodeValue("ens:./OrganizationName", "", True, Nothing)
+                result.PostCode = _xml.GetXMLNodeValue("ens:./Address/PostalCode", "", False, Nothing)
+                result.CountryCode = _xml.GetXMLNodeValue("ens:./Address/CountryCode", "", False, Nothing)
             End If
 
-            Return tmp
+            Return result
         End Function
     End Class
 
