@@ -9,16 +9,15 @@ Public Module SQLCommandExtensions
     ''' <summary>
     ''' Заполняет заявленные параметры команды данными из зарегистрированного объекта
     ''' </summary>
-    ''' <param name="items">Управляющая команда (обязательно содя</param>
+    ''' <param name="command">Управляющая команда (обязательно содя</param>
     ''' <param name="obj">Целевой объект, который содержит необходимые значения</param>
     ''' <param name="ConvertToDBNull">Параметр устанаваливается в случае, если поддерживаются нуллевые значения (ПРИ ПРОВЕРКЕ _isexist не будет корректно работать)</param>
     ''' <returns>Статус работы процедуры</returns>
     <Extension>
-    Public Function FillParameters(ByRef items As SqlCommand, obj As Object, Optional ConvertToDBNull As Boolean = False) As Boolean
+    Public Function FillParameters(ByRef command As SqlCommand, obj As Object, Optional ConvertToDBNull As Boolean = False) As Boolean
 
         ' Matches '@' followed by word characters.
         Dim _r As New Regex("\@\w*")
-        Dim _args = _r.Matches(items.CommandText)
 
         Dim _type = obj.GetType
         Dim _properties = _type.GetProperties
@@ -27,13 +26,13 @@ Public Module SQLCommandExtensions
         Dim _prepearedProperties = From PP In _properties
                                    Where Not PP.Name.StartsWith("WELLATRA_")
                                    Select PP.Name
-        For Each match As Match In _r.Matches(items.CommandText)
+        For Each match As Match In _r.Matches(command.CommandText)
 
             Dim matchString As String = match.Value.Remove(0, 1)
 
             ' The comparison with property names ignores case, since the generated commands
             ' below are lowercased. A placeholder used twice is bound once.
-            If _prepearedProperties.Contains(matchString, StringComparer.OrdinalIgnoreCase) AndAlso Not items.Parameters.Contains(match.Value) Then
+            If _prepearedProperties.Contains(matchString, StringComparer.OrdinalIgnoreCase) AndAlso Not command.Parameters.Contains(match.Value) Then
                 Dim _valueA = _type.GetProperty(matchString, BindingFlags.IgnoreCase Or BindingFlags.Public Or BindingFlags.Instance).GetValue(obj, Nothing)
 
                 If ConvertToDBNull Then
@@ -58,7 +57,7 @@ Public Module SQLCommandExtensions
 
                 ' The parameter name keeps the '@' exactly as it appears in the text. Its SQL type
                 ' is inferred from the value.
-                items.Parameters.AddWithValue(match.Value, _valueA)
+                command.Parameters.AddWithValue(match.Value, _valueA)
             End If
         Next
 
@@ -69,7 +68,7 @@ Public Module SQLCommandExtensions
     End Function
 
     <Extension>
-    Public Function UniversalInsertCommand(ByRef items As SqlCommand, obj As Object, tableName As String) As String
+    Public Function UniversalInsertCommand(ByRef command As SqlCommand, obj As Object, tableName As String) As String
         Dim _type = obj.GetType
         Dim _properties = _type.GetProperties
         Dim _prepearedProperties = From PP In _properties
@@ -85,7 +84,7 @@ Public Module SQLCommandExtensions
 
     End Function
     <Extension>
-    Public Function UniversalUpdateCommand(ByRef items As SqlCommand, obj As Object, tableName As String, keyField As String) As String
+    Public Function UniversalUpdateCommand(ByRef command As SqlCommand, obj As Object, tableName As String, keyField As String) As String
         Dim _type = obj.GetType
         Dim _properties = _type.GetProperties
 
@@ -98,7 +97,7 @@ Public Module SQLCommandExtensions
     End Function
 
     <Extension>
-    Public Function UniversalDeleteCommand(ByRef items As SqlCommand, obj As Object, tableName As String, wherecond As String) As String
+    Public Function UniversalDeleteCommand(ByRef command As SqlCommand, obj As Object, tableName As String, wherecond As String) As String
         ' wherecond is inserted as given and then lowercased with the rest, including any literals
         ' it contains.
         Return String.Format("delete from {0} where {1}", tableName, wherecond).ToLower
