@@ -311,8 +311,7 @@ Public Module DocumentExtensions
                                     Return If(_defReturn, "")
                                 End If
                             End Function).ToList
-        Dim rt2 As List(Of T) = rt.Cast(Of T)().ToList
-        Return rt2
+        Return rt.Cast(Of T)().ToList
     End Function
 
     <Extension()>

@@ -22,7 +22,6 @@ Public Class Zlib
     End Function
 
     Public Shared Function DecompressDeflateWrongHeader(ByVal source As Byte(), ByVal enc As Text.Encoding) As String
-        Dim decompress As String = ""
         Try
             ' The input is Base64 text in enc, not raw compressed bytes.
             Using deStream As New MemoryStream(), sourceStream As New MemoryStream(Convert.FromBase64String(enc.GetString(source)))
@@ -32,8 +31,7 @@ Public Class Zlib
                 sourceStream.ReadByte()
                 Dim deflateStream As New DeflateStream(sourceStream, CompressionMode.Decompress)
                 Dim sReader As New StreamReader(deflateStream, enc)
-                decompress = sReader.ReadToEnd()
-                Return decompress
+                Return sReader.ReadToEnd()
             End Using
         Catch ex As Exception
             Throw New Exception("Ошибка при распаковки архива zLib")
