@@ -120,20 +120,19 @@ End Module
 
 Public Module SQLCommandExtensions
     <Extension()>
-    Function FillParameters(ByRef items As SqlClient.SqlCommand, obj As Object, Optional ConvertToDBNull As Boolean = False) As Boolean
+    Function FillParameters(ByRef command As SqlClient.SqlCommand, obj As Object, Optional ConvertToDBNull As Boolean = False) As Boolean
         Dim SQLParamnames As New Regex("\@\w*")
-        Dim paramMatches As MatchCollection = SQLParamnames.Matches(items.CommandText)
 
         Dim t As Type = obj.GetType
 
         Dim props() As Reflection.PropertyInfo = t.GetProperties()
         Dim availablefileds = (From f In props Where Not f.Name.StartsWith("WELLATRA_") Select f.Name)
 
-        For Each par As Match In SQLParamnames.Matches(items.CommandText)
+        For Each par As Match In SQLParamnames.Matches(command.CommandText)
             Dim parName As String = par.Value.Remove(0, 1)
             ' Names are matched case-sensitively against property names. Properties starting with
             ' WELLATRA_ are never bound.
-            If availablefileds.Contains(parName) AndAlso Not items.Parameters.Contains(par.Value) Then
+            If availablefileds.Contains(parName) AndAlso Not command.Parameters.Contains(par.Value) Then
                 Dim value = t.GetProperty(parName).GetValue(obj, Nothing)
                 ' This must run before the next line. False becomes DBNull and True stays True.
                 If ConvertToDBNull AndAlso TypeOf value Is Boolean Then value = If(value = False, DBNull.Value, True)
@@ -142,7 +141,7 @@ Public Module SQLCommandExtensions
                 ' Empty or whitespace strings are also sent as DBNull.
                 If ConvertToDBNull AndAlso TypeOf value Is String AndAlso String.IsNullOrWhiteSpace(value) Then value = DBNull.Value
 
-                items.Parameters.AddWithValue(par.Value, value)
+                command.Parameters.AddWithValue(par.Value, value)
             End If
 
         Next
@@ -151,7 +150,7 @@ Public Module SQLCommandExtensions
         Return True
     End Function
     <Extension()>
-    Function UniversalInsertCommand(ByRef items As SqlClient.SqlCommand, obj As Object, tableName As String) As String
+    Function UniversalInsertCommand(ByRef command As SqlClient.SqlCommand, obj As Object, tableName As String) As String
         Dim t As Type = obj.GetType
         Dim props() As Reflection.PropertyInfo = t.GetProperties()
         ' Columns and @parameters are built from the same list in the same order, so each column
@@ -166,7 +165,7 @@ Public Module SQLCommandExtensions
         Return $"insert into {tableName}  ({fieldsText}) values ({variablesText})"
     End Function
     <Extension()>
-    Function UniversalUpdateCommand(ByRef items As SqlClient.SqlCommand, obj As Object, tableName As String, keyField As String) As String
+    Function UniversalUpdateCommand(ByRef command As SqlClient.SqlCommand, obj As Object, tableName As String, keyField As String) As String
         Dim t As Type = obj.GetType
         Dim props() As Reflection.PropertyInfo = t.GetProperties()
 
@@ -180,7 +179,7 @@ Public Module SQLCommandExtensions
 
     End Function
     <Extension()>
-    Function UniversalDeleteCommand(ByRef items As SqlClient.SqlCommand, obj As Object, tableName As String, wherecond As String) As String
+    Function UniversalDeleteCommand(ByRef command As SqlClient.SqlCommand, obj As Object, tableName As String, wherecond As String) As String
         ' wherecond is inserted as given and then lowercased, string literals in it included.
         Return $"delete from {tableName} where {wherecond}".ToLower
 

@@ -74,7 +74,7 @@ Namespace API
         End Function
         Private Shared Sub FlushDNS()
             System.Net.ServicePointManager.DnsRefreshTimeout = 0
-            Dim h = System.Net.Dns.GetHostEntry("apps.example")
+            System.Net.Dns.GetHostEntry("apps.example")
             Dim p As New Process
             Dim si As New ProcessStartInfo()
             si.WindowStyle = ProcessWindowStyle.Hidden
