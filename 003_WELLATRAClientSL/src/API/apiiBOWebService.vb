@@ -55,7 +55,7 @@ Namespace API
         End Sub
         Private Shared Sub FlushDNS()
             System.Net.ServicePointManager.DnsRefreshTimeout = 0
-            Dim h = System.Net.Dns.GetHostEntry("web.example")
+            System.Net.Dns.GetHostEntry("web.example")
             Dim p As New Process
             Dim si As New ProcessStartInfo()
             si.WindowStyle = ProcessWindowStyle.Hidden
