@@ -55,14 +55,14 @@ Public NotInheritable Class SimplyCryptAES
             Dim ivBytes = deriveBytes.GetBytes(16)
             Using aes As New AesManaged()
                 aes.KeySize = 256
-                Using encryptor__1 As ICryptoTransform = aes.CreateEncryptor(keyBytes, ivBytes)
+                Using encryptor As ICryptoTransform = aes.CreateEncryptor(keyBytes, ivBytes)
                     Dim memoryStream As MemoryStream = Nothing
                     Dim cryptoStream As CryptoStream = Nothing
                     ' Output is the 32-byte salt followed by the ciphertext, in base64. For
                     ' example, 5 ASCII chars pad to one 16-byte block, giving 48 bytes and 64
                     ' base64 chars.
                     Return WriteMemoryStream(plainText, saltBytes, _
-                                      encryptor__1, memoryStream, _
+                                      encryptor, memoryStream, _
                                       cryptoStream)
                 End Using
             End Using
